@@ -372,7 +372,7 @@ namespace VoiceInputLib
             fTargetLanguage = fCurrentLanguagePair.Substring(index + 1);
 
             // The UI language name is used as the prefix of the status and error messages.
-            fUISourceLanguage = fXlateHelper.GetUILanguageName(fSourceLanguage, UILANGUAGETYPE.LAUIL_LANGUAGENAME, UILANGUAGESHORTCUT.LAUILS_NOSHORTCUT);
+            fUISourceLanguage = fXlateHelper.GetUILanguageName(fSourceLanguage, UILANGUAGETYPE.UILANGUAGE_LANGUAGE_ONLY, UILANGUAGESHORTCUT.UILANGUAGE_SHORTCUT_FALSE);
         }
 
         /// <summary>

@@ -254,7 +254,7 @@ namespace DalleTia.TSLanguagePairMenu
             if (!exist)
             {
                 ToolStripMenuItem item = new ToolStripMenuItem();
-                item.Text = m_helper.GetUILanguagePair(pair, m_pairShortcut ? LVXHELPERLib.UILANGUAGESHORTCUT.UILANGUAGESHORTCUT_ON : LVXHELPERLib.UILANGUAGESHORTCUT.UILANGUAGESHORTCUT_OFF);
+                item.Text = m_helper.GetUILanguagePair(pair, m_pairShortcut ? LVXHELPERLib.UILANGUAGESHORTCUT.UILANGUAGE_SHORTCUT_TRUE : LVXHELPERLib.UILANGUAGESHORTCUT.UILANGUAGE_SHORTCUT_FALSE);
                 item.Tag = pair;
                 item.Checked = false;
 
@@ -317,7 +317,7 @@ namespace DalleTia.TSLanguagePairMenu
             if (!exist)
             {
                 ToolStripMenuItem item = new ToolStripMenuItem();
-                item.Text = m_helper.GetUILanguageName(src, LVXHELPERLib.UILANGUAGETYPE.UILANGUAGE_TYPE_SOURCE, m_pairShortcut ? LVXHELPERLib.UILANGUAGESHORTCUT.UILANGUAGESHORTCUT_ON : LVXHELPERLib.UILANGUAGESHORTCUT.UILANGUAGESHORTCUT_OFF);
+                item.Text = m_helper.GetUILanguageName(src, LVXHELPERLib.UILANGUAGETYPE.UILANGUAGE_LANGUAGE_FROM, m_pairShortcut ? LVXHELPERLib.UILANGUAGESHORTCUT.UILANGUAGE_SHORTCUT_TRUE : LVXHELPERLib.UILANGUAGESHORTCUT.UILANGUAGE_SHORTCUT_FALSE);
                 item.Checked = false;
                 item.Tag = src;
 
@@ -368,7 +368,7 @@ namespace DalleTia.TSLanguagePairMenu
             if (!exist)
             {
                 ToolStripMenuItem item = new ToolStripMenuItem();
-                item.Text = m_helper.GetUILanguageName(trg, LVXHELPERLib.UILANGUAGETYPE.UILANGUAGE_TYPE_TARGET, m_pairShortcut ? LVXHELPERLib.UILANGUAGESHORTCUT.UILANGUAGESHORTCUT_ON : LVXHELPERLib.UILANGUAGESHORTCUT.UILANGUAGESHORTCUT_OFF);
+                item.Text = m_helper.GetUILanguageName(trg, LVXHELPERLib.UILANGUAGETYPE.UILANGUAGE_LANGUAGE_TO, m_pairShortcut ? LVXHELPERLib.UILANGUAGESHORTCUT.UILANGUAGE_SHORTCUT_TRUE : LVXHELPERLib.UILANGUAGESHORTCUT.UILANGUAGE_SHORTCUT_FALSE);
                 item.Tag = trg;
                 item.Checked = false;
 
@@ -464,14 +464,14 @@ namespace DalleTia.TSLanguagePairMenu
             
             // The top two slots always use full names without the shortcut form, whatever
             // m_pairShortcut is.
-            currentItem.Text = m_helper.GetUILanguagePair(m_curPair, LVXHELPERLib.UILANGUAGESHORTCUT.UILANGUAGESHORTCUT_OFF);
+            currentItem.Text = m_helper.GetUILanguagePair(m_curPair, LVXHELPERLib.UILANGUAGESHORTCUT.UILANGUAGE_SHORTCUT_FALSE);
             currentItem.Tag = m_curPair;
             currentItem.Click -= m_pairEH;
             currentItem.Click += m_pairEH;
             
             string reversePair = ReverseLanguagePair(m_curPair);
             ToolStripMenuItem reverseItem = (ToolStripMenuItem)(m_pairItems[1]);
-            reverseItem.Text = m_helper.GetUILanguagePair(reversePair, LVXHELPERLib.UILANGUAGESHORTCUT.UILANGUAGESHORTCUT_OFF);
+            reverseItem.Text = m_helper.GetUILanguagePair(reversePair, LVXHELPERLib.UILANGUAGESHORTCUT.UILANGUAGE_SHORTCUT_FALSE);
             reverseItem.Tag = reversePair;
             reverseItem.Click -= m_pairEH;
             reverseItem.Click += m_pairEH;
@@ -707,7 +707,7 @@ namespace DalleTia.TSLanguagePairMenu
                     // with "Cs" and "Ct" for the two Chinese variants. For example, "English to
                     // French" gives "LanguagePicker_EF".
                     img = (Bitmap)m_resMgr.GetObject("LanguagePicker_" + GetLanguagePairInitial(m_curPair));
-                    ttip = m_helper.GetUILanguagePair(m_curPair, LVXHELPERLib.UILANGUAGESHORTCUT.UILANGUAGESHORTCUT_OFF);
+                    ttip = m_helper.GetUILanguagePair(m_curPair, LVXHELPERLib.UILANGUAGESHORTCUT.UILANGUAGE_SHORTCUT_FALSE);
                 }
                 
                 // When the pair has no image, or no pair is set, the not-translating image is

@@ -192,7 +192,7 @@ namespace DalleTia.Interfaces
         /// </summary>
         public bool IsInstalledSpeech()
         {
-            Type type = Type.GetTypeFromProgID(kProgID_LVAgent);
+            Type type = ProgIdLookup.Find(kProgID_LVAgent);
             return type != null;
         }
         public void SpeechTextCommand(string language, string text)
@@ -303,7 +303,7 @@ namespace DalleTia.Interfaces
 
         public bool IsInstalledCxJ()
         {
-            Type type = Type.GetTypeFromProgID(kProgID_CxJDictionaryBrowser);
+            Type type = ProgIdLookup.Find(kProgID_CxJDictionaryBrowser);
             return type != null;
         }
         #endregion
@@ -311,20 +311,20 @@ namespace DalleTia.Interfaces
         #region DictionaryBrowser
         public bool IsInstalledMultiDB()
         {
-            Type type = Type.GetTypeFromProgID(kProgID_MultiDictionaryBrowser);
+            Type type = ProgIdLookup.Find(kProgID_MultiDictionaryBrowser);
             return type != null;
         }
 
         public bool IsInstalledDB()
         {
-            Type type = Type.GetTypeFromProgID(kProgID_DictionaryBrowser);
+            Type type = ProgIdLookup.Find(kProgID_DictionaryBrowser);
             return type != null;
         }
 
         public bool IsInstalledKenDic()
         {
             // Checks the same ProgID string that LookupEWDictionary launches.
-            Type type = Type.GetTypeFromProgID(kEWDictionryProgID);
+            Type type = ProgIdLookup.Find(kEWDictionryProgID);
             return type != null;
         }
         #endregion
@@ -332,14 +332,14 @@ namespace DalleTia.Interfaces
         #region LVDictionary
         public bool IsInstalledLVDictionary()
         {
-            Type type = Type.GetTypeFromProgID(kProgID_LVDictionary);
+            Type type = ProgIdLookup.Find(kProgID_LVDictionary);
             return type != null;
         }
         public void LookupLVDictionary(string strText)
         {
             try
             {
-                Type lvDicType = Type.GetTypeFromProgID(kProgID_LVDictionary);
+                Type lvDicType = ProgIdLookup.Find(kProgID_LVDictionary);
                 // Every failure is swallowed by the catch below, including an unregistered ProgID
                 // (null type), a missing Command or GetHwnd member, or a failed window activation.
                 // The lookup then silently does nothing.
@@ -382,8 +382,8 @@ namespace DalleTia.Interfaces
             // loader is. So each call flips the state. The returned value is the new visibility:
             // true means it was just loaded.
             Type type = flag ? 
-                Type.GetTypeFromProgID(kProgID_DesktopBand_BandObjectUnloader) : 
-                Type.GetTypeFromProgID(kProgID_DesktopBand_BandObjectLoader);
+                ProgIdLookup.Find(kProgID_DesktopBand_BandObjectUnloader) : 
+                ProgIdLookup.Find(kProgID_DesktopBand_BandObjectLoader);
             // SHLoadInProc is declared with PreserveSig false, so a failing HRESULT surfaces as an
             // exception to the caller. A null type from an unregistered ProgID throws here too,
             // because this method has no catch.
@@ -406,12 +406,12 @@ namespace DalleTia.Interfaces
         }
         public bool IsInstalledHotTrans()
         {
-            Type type  = Type.GetTypeFromProgID(kProgID_HotTrans);
+            Type type  = ProgIdLookup.Find(kProgID_HotTrans);
             return type != null;
         }
         public bool IsInstalledSearchTrans()
         {
-            Type type  = Type.GetTypeFromProgID(kProgID_SearchTranslator);
+            Type type  = ProgIdLookup.Find(kProgID_SearchTranslator);
             return type != null;
         }
     }

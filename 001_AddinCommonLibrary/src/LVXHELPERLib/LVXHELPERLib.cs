@@ -3,11 +3,6 @@
 namespace LVXHELPERLib {
     
     
-    /// <summary>
-    /// The identifier GUID and name tie this enum to the COM type library; changing either breaks
-    /// type equivalence.
-    /// </summary>
-    [System.Runtime.InteropServices.TypeIdentifierAttribute("44c7339e-9dea-47c9-bdb9-790e5cb58664", "LVXHELPERLib.UILANGUAGESHORTCUT")]
     public enum UILANGUAGESHORTCUT {
         
         /// <summary>
@@ -18,7 +13,6 @@ namespace LVXHELPERLib {
         UILANGUAGE_SHORTCUT_TRUE = 1,
     }
     
-    [System.Runtime.InteropServices.TypeIdentifierAttribute("44c7339e-9dea-47c9-bdb9-790e5cb58664", "LVXHELPERLib.UILANGUAGETYPE")]
     public enum UILANGUAGETYPE {
         
         UILANGUAGE_LANGUAGE_ONLY = 0,
