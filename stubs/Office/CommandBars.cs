@@ -58,8 +58,6 @@ namespace Microsoft.Office.Core
 		public CommandBar Add(object Name = null, object Position = null, object MenuBar = null, object Temporary = null)
 		{
 			var bar = new CommandBar(this, IsGiven(Name) ? Convert.ToString(Name) : "Custom " + (fBars.Count + 1));
-			if (IsGiven(Position))
-				bar.Position = (MsoBarPosition)Convert.ToInt32(Position);
 			fBars.Add(bar);
 			return bar;
 		}
@@ -83,7 +81,6 @@ namespace Microsoft.Office.Core
 		}
 
 		public string Name { get; set; }
-		public MsoBarPosition Position { get; set; } = MsoBarPosition.msoBarTop;
 		public CommandBarControls Controls { get; }
 		public bool Visible { get; set; }
 		public MsoBarProtection Protection { get; set; }
@@ -112,7 +109,7 @@ namespace Microsoft.Office.Core
 				case MsoControlType.msoControlEdit:
 				case MsoControlType.msoControlDropdown:
 				case MsoControlType.msoControlComboBox:
-					control = new CommandBarComboBox(this, type);
+					control = new CommandBarComboBox(this);
 					break;
 				default:
 					throw new ArgumentException("Unsupported control type " + type, nameof(Type));
@@ -135,13 +132,11 @@ namespace Microsoft.Office.Core
 	{
 		readonly CommandBarControls fOwner;
 
-		internal CommandBarControl(CommandBarControls owner, MsoControlType type)
+		internal CommandBarControl(CommandBarControls owner)
 		{
 			fOwner = owner;
-			Type = type;
 		}
 
-		public MsoControlType Type { get; }
 		public string Caption { get; set; } = "";
 		public string Tag { get; set; } = "";
 		public string Parameter { get; set; } = "";
@@ -160,7 +155,7 @@ namespace Microsoft.Office.Core
 
 	public class CommandBarButton : CommandBarControl
 	{
-		internal CommandBarButton(CommandBarControls owner) : base(owner, MsoControlType.msoControlButton)
+		internal CommandBarButton(CommandBarControls owner) : base(owner)
 		{
 		}
 
@@ -186,7 +181,7 @@ namespace Microsoft.Office.Core
 		readonly List<string> fItems = new List<string>();
 		int fListIndex;
 
-		internal CommandBarComboBox(CommandBarControls owner, MsoControlType type) : base(owner, type)
+		internal CommandBarComboBox(CommandBarControls owner) : base(owner)
 		{
 		}
 
@@ -205,8 +200,6 @@ namespace Microsoft.Office.Core
 				fListIndex = value;
 			}
 		}
-
-		public string Text => fListIndex > 0 ? fItems[fListIndex - 1] : "";
 
 		public string get_List(int Index) => fItems[Index - 1];
 

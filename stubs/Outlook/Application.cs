@@ -85,8 +85,6 @@ namespace Microsoft.Office.Interop.Outlook
 				fSelected.Add(Item);
 		}
 
-		public void RemoveFromSelection(object Item) => fSelected.Remove(Item);
-
 		public void ClearSelection() => fSelected.Clear();
 
 		public void Close() => fApplication.ExplorerClosed();
