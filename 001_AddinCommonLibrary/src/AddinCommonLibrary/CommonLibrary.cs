@@ -928,11 +928,11 @@ namespace AddinCommonLibrary
 		{
 			try
 			{
-				if (fXlateHelper != null)
+				if (fXlateHelper != null && Marshal.IsComObject(fXlateHelper))
 				{
 					Marshal.ReleaseComObject(fXlateHelper);
 				}
-				if (m_TouchLib != null)
+				if (m_TouchLib != null && Marshal.IsComObject(m_TouchLib))
 				{
 					Marshal.ReleaseComObject(m_TouchLib);
 				}
@@ -974,7 +974,7 @@ namespace AddinCommonLibrary
 			get
 			{
 				// 普通登録されている
-				return Type.GetTypeFromProgID(fProgID_Agent) != null;
+				return DalleTia.Interfaces.ProgIdLookup.Find(fProgID_Agent) != null;
 			}
 		}
 
