@@ -19,7 +19,7 @@ namespace DalleTia.Interfaces
         private const string kProgID_TranslationAssistantApplication = "K19TranslationAssistant.Application";
         private const string kProgID_GrinderApplication = "K19Grinder.Application";
         private const string kProgID_SearchTranslator = "K19SearchTranslator.Application";
-        private const string kProgID_TranslationAssistantLight = "K19TranslationAssistantLight.Application";
+        private const string kProgID_TranslationAssistantLight = "K19TranslatorAssistantLight.Application";
         private const string kProgID_SmartBrowser = "K19SmartBrowser.Application";
         private const string kProgID_DictionaryBrowserLight = "K19DictionaryBrowserLight.Application";
         private const string kEWDictionryProgID = "K19EWDictionaryBrowserExe.Application";
