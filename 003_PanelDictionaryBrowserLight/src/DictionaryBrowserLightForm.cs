@@ -18,6 +18,7 @@ using DalleTia.StringUtils;
 
 namespace Panel.DictionaryBrowserLight
 {
+	[System.Runtime.InteropServices.ProgId("K19DictionaryBrowserLight.Application")]
 	public partial class DictionaryBrowserLightForm : Form, IKoryaAppletInterface
 	{
         private const int kStyleNameWidth = 100;
