@@ -355,12 +355,12 @@ namespace Panel.DictionaryBrowserLight
 
             if (fXlateHelper != null)
             {
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(fXlateHelper);
+                if (System.Runtime.InteropServices.Marshal.IsComObject(fXlateHelper)) System.Runtime.InteropServices.Marshal.ReleaseComObject(fXlateHelper);
             }
 
             if (COMServer != null)
             {
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(COMServer);
+                if (System.Runtime.InteropServices.Marshal.IsComObject(COMServer)) System.Runtime.InteropServices.Marshal.ReleaseComObject(COMServer);
             }
         }
 
@@ -848,7 +848,10 @@ namespace Panel.DictionaryBrowserLight
             result.Append(kEndHtml);
 
             webResultView.DocumentText = result.ToString();
-            webResultView.Document.Click += Document_Click;
+            if (webResultView.Document != null)
+            {
+                webResultView.Document.Click += Document_Click;
+            }
         }
 
         private void Document_Click(object sender, HtmlElementEventArgs e)

@@ -5,7 +5,6 @@
 // English/Japanese pair that holds the word (the asked pair first); the translation dictionary from the asked pair.
 using System.Collections.Generic;
 using System.IO;
-using System.Net;
 using DalleTia.Interfaces;
 using LVXHELPERLib;
 
@@ -74,13 +73,18 @@ namespace Panel.DictionaryBrowserLight
 				if (key.Length > 0 && EngineData.Current.WordsOf(pair).TryGetValue(key, out target))
 				{
 					resultLanguagePair = pair;
-					resultHtml = "<div><span class='classSource'><b>" + WebUtility.HtmlEncode(queryText.Trim()) + "</b></span></div>\r\n"
-						+ "<div><span class='classTarget'><a name='LookupRevTerm' href='#'>" + WebUtility.HtmlEncode(target) + "</a></span></div>\r\n"
+					resultHtml = "<div><span class='classSource'><b>" + Html(queryText.Trim()) + "</b></span></div>\r\n"
+						+ "<div><span class='classTarget'><a name='LookupRevTerm' href='#'>" + Html(target) + "</a></span></div>\r\n"
 						+ "<div><span class='classUILang'><a name='LookupOuterEWDict' href='#'>英和・和英辞典で引く</a></span></div>\r\n";
 					return DBLLookupResult.DBLReulst_OK;
 				}
 			}
 			return DBLLookupResult.DBLReulst_NothingWord;
+		}
+
+		static string Html(string text)
+		{
+			return text.Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;");
 		}
 
 		bool Installed(DBLLookupDictionary dict)
