@@ -3,12 +3,12 @@ using System.Collections.Generic;
 using System.Drawing;
 using System.Linq;
 using System.Reflection;
-using System.Runtime.InteropServices;
 using System.Threading;
 using System.Windows.Forms;
 using DalleTia.Interfaces;
 using LVXHELPERLib;
 using Microsoft.Win32;
+using Panel.DictionaryBrowserLight;
 using Panel.TranslatorAssistantLight;
 using SuitePrograms;
 using Tests.Common;
@@ -30,7 +30,7 @@ namespace TranslatorViewer.Tests
 
 		public void Dispose()
 		{
-			foreach (Form form in Application.OpenForms.OfType<TranslationAssistantLightForm>().ToArray())
+			foreach (Form form in Application.OpenForms.OfType<Form>().ToArray())
 			{
 				form.Close();
 			}
@@ -180,7 +180,8 @@ namespace TranslatorViewer.Tests
 
 			Get<TextBox>("txTarget").Select(5, 2);
 			Get<ToolStripButton>("btLookup").PerformClick();
-			Assert.Equal("0|世界|English to Japanese|General", DictionaryViewerProbe.Last);
+			DictionaryBrowserLightForm dictionary = Application.OpenForms.OfType<DictionaryBrowserLightForm>().Single();
+			Assert.Equal("世界", ((ToolStripComboBox)typeof(DictionaryBrowserLightForm).GetField("txSource", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(dictionary)).Text);
 		}
 
 		[Fact]
@@ -198,18 +199,6 @@ namespace TranslatorViewer.Tests
 		void Raise(string method, DragEventArgs e)
 		{
 			typeof(Control).GetMethod(method, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(fForm, new object[] { e });
-		}
-	}
-
-	/// <summary>Takes the dictionary viewer's place under its ProgID in this test program.</summary>
-	[ProgId("K19DictionaryBrowserLight.Application")]
-	public class DictionaryViewerProbe
-	{
-		public static string Last;
-
-		public void SetCommandParam(int command, string text, string pair, string style)
-		{
-			Last = string.Join("|", command, text, pair, style);
 		}
 	}
 }
