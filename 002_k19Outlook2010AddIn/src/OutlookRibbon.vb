@@ -155,12 +155,12 @@ Partial Public Class OutlookRibbon
             End If
             ' If the search translator is not registered, the placeholder becomes an empty string.
             ' This removes the group rather than showing a button that cannot start its program.
-            If Not Type.GetTypeFromProgID(kProgID_SearchTranslator) Is Nothing Then
+            If Not DalleTia.Interfaces.ProgIdLookup.Find(kProgID_SearchTranslator) Is Nothing Then
                 xml = xml.Replace(fXmlReplaseSearchTrans, xmlST)
             Else
                 xml = xml.Replace(fXmlReplaseSearchTrans, "")
             End If
-            If Not Type.GetTypeFromProgID(kProgID_LVSpeech) Is Nothing Then
+            If Not DalleTia.Interfaces.ProgIdLookup.Find(kProgID_LVSpeech) Is Nothing Then
                 xml = xml.Replace(fXmlReplaseLVSpeech, xmlLS)
             Else
                 xml = xml.Replace(fXmlReplaseLVSpeech, "")
@@ -176,12 +176,12 @@ Partial Public Class OutlookRibbon
             Else
                 xml = xmlBase.Replace(fXmlReplaseString, xmlBI)
             End If
-            If Not Type.GetTypeFromProgID(kProgID_SearchTranslator) Is Nothing Then
+            If Not DalleTia.Interfaces.ProgIdLookup.Find(kProgID_SearchTranslator) Is Nothing Then
                 xml = xml.Replace(fXmlReplaseSearchTrans, xmlST)
             Else
                 xml = xml.Replace(fXmlReplaseSearchTrans, "")
             End If
-            If Not Type.GetTypeFromProgID(kProgID_LVSpeech) Is Nothing Then
+            If Not DalleTia.Interfaces.ProgIdLookup.Find(kProgID_LVSpeech) Is Nothing Then
                 xml = xml.Replace(fXmlReplaseLVSpeech, xmlLS)
             Else
                 xml = xml.Replace(fXmlReplaseLVSpeech, "")
@@ -479,13 +479,13 @@ Partial Public Class OutlookRibbon
             If pressed Then
                 m_watch = True
                 Select Case control.Id
-                    Case "TouchTrans"
+                    Case fTouchTransID
                         fThisAddin.TSelectedindex = 1
                         m_watchCommand = WATCHCOMMAND.TRANSLATE
                         fThisAddin.TouchLookupFormOpend = False
                         fThisAddin.TouchTranslationFormOpend = True
                         fThisAddin.HideTouchLookupForm()
-                    Case "TouchDict"
+                    Case fTouchDictID
                         fThisAddin.TSelectedindex = 2
                         m_watchCommand = WATCHCOMMAND.LOOKUP
                         fThisAddin.TouchLookupFormOpend = True

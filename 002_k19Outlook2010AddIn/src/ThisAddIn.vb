@@ -19,9 +19,9 @@ Partial Public Class ThisAddIn
     Dim Is2007toolbar As Boolean = False
     Dim IsWIN10 As Boolean = False
     Private timer As New System.Windows.Forms.Timer
-    Private TSelectedindex As Integer = 0
-    Private TouchLookupFormOpend As Boolean = False
-    Private TouchTranslationFormOpend As Boolean = False
+    Friend TSelectedindex As Integer = 0
+    Friend TouchLookupFormOpend As Boolean = False
+    Friend TouchTranslationFormOpend As Boolean = False
     ' Define global engine CommandBarComboBox.
     Dim WithEvents g_ComboEngine As Office.CommandBarComboBox
     ' Define global source CommandBarComboBox.
