@@ -184,7 +184,7 @@ namespace VoiceInputLib
             if (fXlateHelper != null)
             {
                 // After this release fXlateHelper must not be used.
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(fXlateHelper);
+                if (System.Runtime.InteropServices.Marshal.IsComObject(fXlateHelper)) System.Runtime.InteropServices.Marshal.ReleaseComObject(fXlateHelper);
             }
         }
 
