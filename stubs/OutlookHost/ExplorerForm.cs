@@ -16,7 +16,7 @@ namespace OutlookHost
 		{
 			fHost = host;
 			Text = "Outlook";
-			Size = new Size(900, 560);
+			Size = new Size(1000, 600);
 			Items = new ListView { Dock = DockStyle.Fill, View = View.Details, FullRowSelect = true, HideSelection = false };
 			Items.Columns.Add("Subject", 260);
 			Items.Columns.Add("Class", 110);

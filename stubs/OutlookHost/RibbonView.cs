@@ -42,7 +42,7 @@ namespace OutlookHost
 			fRibbon = ribbon;
 			fWindow = window;
 			Dock = DockStyle.Top;
-			Height = 150;
+			Height = 175;
 			XElement root = XDocument.Parse(xml).Root;
 			string loadImage = Attr(root, "loadImage");
 			foreach (XElement tab in Children(root, "tab"))
@@ -51,10 +51,12 @@ namespace OutlookHost
 				FlowLayoutPanel groups = new FlowLayoutPanel { Dock = DockStyle.Fill, WrapContents = false, AutoScroll = true };
 				foreach (XElement group in Children(tab, "group"))
 				{
-					GroupBox box = new GroupBox { Text = Attr(group, "label"), AutoSize = true, AutoSizeMode = AutoSizeMode.GrowAndShrink };
-					FlowLayoutPanel controls = new FlowLayoutPanel { Dock = DockStyle.Fill, AutoSize = true, FlowDirection = FlowDirection.TopDown, WrapContents = true, MaximumSize = new Size(0, 80) };
+					GroupBox box = new GroupBox { Text = Attr(group, "label") };
+					FlowLayoutPanel controls = new FlowLayoutPanel { Location = new Point(4, 18), FlowDirection = FlowDirection.TopDown, WrapContents = true };
 					foreach (XElement element in group.Elements())
 						controls.Controls.Add(Build(element, loadImage));
+					controls.Size = controls.GetPreferredSize(new Size(0, 105));
+					box.Size = new Size(controls.Width + 8, 130);
 					box.Controls.Add(controls);
 					groups.Controls.Add(box);
 				}

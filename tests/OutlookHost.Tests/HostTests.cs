@@ -28,7 +28,7 @@ namespace OutlookHost.Tests
 			Application.DoEvents();
 		}
 
-		// As in a new Outlook process, the add-in's shared objects (its VSTO factory, its ribbon) are not there yet.
+		// As in a new Outlook process, the add-in's shared objects (its VSTO factory, its module's globals) are not there yet.
 		Host Start(string version)
 		{
 			const BindingFlags shared = BindingFlags.Static | BindingFlags.Public | BindingFlags.NonPublic;
