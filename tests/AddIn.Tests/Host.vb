@@ -62,6 +62,38 @@ End Class
 ''' </summary>
 Public Module Host
 
+    Private fInvoker As Control
+
+    ''' <summary>
+    ''' Runs the action on the one thread that holds the add-in and its windows (as Outlook's UI thread
+    ''' does), with a message loop of its own; its failure is the caller's.
+    ''' </summary>
+    Public Sub OnUi(ByVal action As Action)
+        If fInvoker Is Nothing Then
+            Dim ready As New Threading.ManualResetEvent(False)
+            Dim thread As New Threading.Thread(Sub()
+                                                   Dim invoker As New Control()
+                                                   invoker.CreateControl()
+                                                   fInvoker = invoker
+                                                   ready.Set()
+                                                   Application.Run()
+                                               End Sub)
+            thread.SetApartmentState(Threading.ApartmentState.STA)
+            thread.IsBackground = True
+            thread.Start()
+            ready.WaitOne()
+        End If
+        Dim failure As Exception = Nothing
+        fInvoker.Invoke(New MethodInvoker(Sub()
+                                              Try
+                                                  action()
+                                              Catch ex As Exception
+                                                  failure = ex
+                                              End Try
+                                          End Sub))
+        If failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw()
+    End Sub
+
     Public Const EnginePairKey As String = "Software\DalleTia_Corp\KoryaV19\Addin2007\Outlook2010"
 
     Public App As Outlook.Application

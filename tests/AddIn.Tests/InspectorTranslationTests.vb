@@ -9,55 +9,63 @@ Public Class InspectorTranslationTests
 
     <Fact>
     Public Sub J4_Overwrite_TranslatesEachBlockInPlace_AndPutsTheCaretBackAtTheStart()
-        Reset()
-        Dim doc As Word.Document = OpenAndSelect(NewMail("s", Body), 4, Body.Length)
+        OnUi(Sub()
+            Reset()
+            Dim doc As Word.Document = OpenAndSelect(NewMail("s", Body), 4, Body.Length)
 
-        Ribbon.OnTranslationOverwrite(Control("K19_Translation1Overwrite"))
+            Ribbon.OnTranslationOverwrite(Control("K19_Translation1Overwrite"))
 
-        ' Line breaks join their lines into one block (as CRLF); a paragraph mark closes a block and stays.
-        Dim expected As String = "Hi:" & vbCr & EngineTranslation("hello world" & vbCrLf & "good morning") & vbCr & EngineTranslation("this is a pen.") & vbCr
-        Assert.Equal(expected, doc.Content.Text)
-        Assert.Equal(4, doc.Application.Selection.Start)
-        Assert.Equal(4, doc.Application.Selection.End)
+            ' Line breaks join their lines into one block (as CRLF); a paragraph mark closes a block and stays.
+            Dim expected As String = "Hi:" & vbCr & EngineTranslation("hello world" & vbCrLf & "good morning") & vbCr & EngineTranslation("this is a pen.") & vbCr
+            Assert.Equal(expected, doc.Content.Text)
+            Assert.Equal(4, doc.Application.Selection.Start)
+            Assert.Equal(4, doc.Application.Selection.End)
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub J5_Insert_PutsEachTranslationAfterItsBlockBehindALineBreak()
-        Reset()
-        Dim doc As Word.Document = OpenAndSelect(NewMail("s", Body), 4, Body.Length)
+        OnUi(Sub()
+            Reset()
+            Dim doc As Word.Document = OpenAndSelect(NewMail("s", Body), 4, Body.Length)
 
-        Ribbon.OnTranslationInsert(Control("K19_TranslationInsert"))
+            Ribbon.OnTranslationInsert(Control("K19_TranslationInsert"))
 
-        Dim expected As String = "Hi:" & vbCr & "hello world" & vbVerticalTab & "good morning" & vbVerticalTab & EngineTranslation("hello world" & vbCrLf & "good morning") & vbCr &
-            "this is a pen." & vbVerticalTab & EngineTranslation("this is a pen.") & vbCr
-        Assert.Equal(expected, doc.Content.Text)
-        Assert.Equal(4, doc.Application.Selection.Start)
+            Dim expected As String = "Hi:" & vbCr & "hello world" & vbVerticalTab & "good morning" & vbVerticalTab & EngineTranslation("hello world" & vbCrLf & "good morning") & vbCr &
+                "this is a pen." & vbVerticalTab & EngineTranslation("this is a pen.") & vbCr
+            Assert.Equal(expected, doc.Content.Text)
+            Assert.Equal(4, doc.Application.Selection.Start)
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub J5_ProtectedDocument_OpensTheViewerWithTheSelection_AndLeavesTheDocument()
-        Reset()
-        Dim doc As Word.Document = OpenAndSelect(NewMail("s", Body), 4, 15)
-        doc.ProtectionType = Word.WdProtectionType.wdAllowOnlyReading
+        OnUi(Sub()
+            Reset()
+            Dim doc As Word.Document = OpenAndSelect(NewMail("s", Body), 4, 15)
+            doc.ProtectionType = Word.WdProtectionType.wdAllowOnlyReading
 
-        Ribbon.OnTranslationInsert(Control("K19_TranslationInsert"))
+            Ribbon.OnTranslationInsert(Control("K19_TranslationInsert"))
 
-        Assert.Equal(Body, doc.Content.Text)
-        Assert.True(PumpUntil(Function() Shows(OpenForm("TranslationAssistantLightForm"), "hello world")))
+            Assert.Equal(Body, doc.Content.Text)
+            Assert.True(PumpUntil(Function() Shows(OpenForm("TranslationAssistantLightForm"), EngineTranslation("hello world"))))
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub EmptySelection_GivesItsMessage_AndChangesNothing()
-        Reset()
-        Dim doc As Word.Document = OpenAndSelect(NewMail("s", Body), Body.Length, Body.Length)
+        OnUi(Sub()
+            Reset()
+            Dim doc As Word.Document = OpenAndSelect(NewMail("s", Body), Body.Length, Body.Length)
 
-        Using closer As New DialogCloser
-            Ribbon.OnTranslationOverwrite(Control("K19_Translation1Overwrite"))
-            Assert.True(closer.Closed)
-            Assert.Equal(AddinName, closer.Caption)
-            If closer.Message IsNot Nothing Then Assert.Equal(ERROR_NO_TEXT, closer.Message)
-        End Using
-        Assert.Equal(Body, doc.Content.Text)
+            Using closer As New DialogCloser
+                Ribbon.OnTranslationOverwrite(Control("K19_Translation1Overwrite"))
+                Assert.True(closer.Closed)
+                Assert.Equal(AddinName, closer.Caption)
+                If closer.Message IsNot Nothing Then Assert.Equal(ERROR_NO_TEXT, closer.Message)
+            End Using
+            Assert.Equal(Body, doc.Content.Text)
+        End Sub)
     End Sub
 
 End Class

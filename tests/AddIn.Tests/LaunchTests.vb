@@ -15,111 +15,136 @@ Public Class LaunchTests
         Return SuiteLog().LastOrDefault(Function(l) l.StartsWith(progId & "|"))
     End Function
 
+    ' The dictionary viewer's lookup box (a tool strip combo box).
+    Private Shared Function LookupText() As String
+        Dim form As Windows.Forms.Form = OpenForm("DictionaryBrowserLightForm")
+        If form Is Nothing Then Return Nothing
+        Return form.GetType().GetField("txSource", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(form).Text
+    End Function
+
     <Fact>
     Public Sub J7_SendToTA_FromTheInspector_SendsTheSelection()
-        Reset()
-        SelectInInspector("hello world")
+        OnUi(Sub()
+            Reset()
+            SelectInInspector("hello world")
 
-        Ribbon.OnSendToTA(Control("K19_SendToTA"))
+            Ribbon.OnSendToTA(Control("K19_SendToTA"))
 
-        Assert.Equal("K19TranslationAssistant.Application|0|hello world|" & Pair & "|" & AddinLib.CurrentEngineStyle, Received("K19TranslationAssistant.Application"))
+            Assert.Equal("K19TranslationAssistant.Application|0|hello world|" & Pair & "|" & AddinLib.CurrentEngineStyle, Received("K19TranslationAssistant.Application"))
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub J7_SendToTA_FromTheExplorer_SendsTheItemsBody()
-        Reset()
-        App.ActiveExplorer().AddToSelection(NewMail("s", "good morning"))
+        OnUi(Sub()
+            Reset()
+            App.ActiveExplorer().AddToSelection(NewMail("s", "good morning"))
 
-        Ribbon.OnSendToTA2(Control("K19_SendToTA"))
+            Ribbon.OnSendToTA2(Control("K19_SendToTA"))
 
-        Assert.StartsWith("K19TranslationAssistant.Application|0|good morning|", Received("K19TranslationAssistant.Application"))
+            Assert.StartsWith("K19TranslationAssistant.Application|0|good morning|", Received("K19TranslationAssistant.Application"))
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub J8_TranslationViewer_ShowsTheSelection()
-        Reset()
-        SelectInInspector("this is a book")
+        OnUi(Sub()
+            Reset()
+            SelectInInspector("this is a book")
 
-        Ribbon.OnTranslationViewer(Control("K19_TranslationViewer"))
+            Ribbon.OnTranslationViewer(Control("K19_TranslationViewer"))
 
-        Assert.True(PumpUntil(Function() Shows(OpenForm("TranslationAssistantLightForm"), "this is a book")))
+            Assert.True(PumpUntil(Function() Shows(OpenForm("TranslationAssistantLightForm"), EngineTranslation("this is a book"))))
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub J9_DictionaryViewer_LooksUpTheSelection()
-        Reset()
-        SelectInInspector("machine")
+        OnUi(Sub()
+            Reset()
+            SelectInInspector("machine")
 
-        Ribbon.OnDictionaryViewer(Control("K19_DictionaryViewer"))
+            Ribbon.OnDictionaryViewer(Control("K19_DictionaryViewer"))
 
-        Assert.True(PumpUntil(Function() Shows(OpenForm("DictionaryBrowserLightForm"), "machine")))
+            Assert.True(PumpUntil(Function() LookupText() = "machine"))
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub J10_SearchTranslation_SendsTheSelection()
-        Reset()
-        SelectInInspector("good morning")
+        OnUi(Sub()
+            Reset()
+            SelectInInspector("good morning")
 
-        Ribbon.OnSearchTranslation(Control("K19_SearchTranslation"))
+            Ribbon.OnSearchTranslation(Control("K19_SearchTranslation"))
 
-        Assert.StartsWith("K19SearchTranslator.Application|0|good morning|" & Pair & "|", Received("K19SearchTranslator.Application"))
+            Assert.StartsWith("K19SearchTranslator.Application|0|good morning|" & Pair & "|", Received("K19SearchTranslator.Application"))
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub J11_AddinSpeech_ReadsTheSelectionAloud()
-        Reset()
-        SelectInInspector("hello there")
+        OnUi(Sub()
+            Reset()
+            SelectInInspector("hello there")
 
-        Assert.True(Ribbon.GetAddinSpeechEnabled(Control("K19_AddinSpeech")))
-        Ribbon.OnAddinSpeech(Control("K19_AddinSpeech"))
+            Assert.True(Ribbon.GetAddinSpeechEnabled(Control("K19_AddinSpeech")))
+            Ribbon.OnAddinSpeech(Control("K19_AddinSpeech"))
 
-        Assert.Equal("hello there", TAROHELPERLib.HelperCom.LastSpokenText)
+            Assert.Equal("hello there", TAROHELPERLib.HelperCom.LastSpokenText)
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub J12_StyleManager_AndFontPreferences_OpenWithTheCurrentPair()
-        Reset()
+        OnUi(Sub()
+            Reset()
 
-        Ribbon.OnStyleManager(Control("K19_StyleManager"))
-        Ribbon.OnFontPrefsEditor(Control("K19_FontPrefsEditor"))
+            Ribbon.OnStyleManager(Control("K19_StyleManager"))
+            Ribbon.OnFontPrefsEditor(Control("K19_FontPrefsEditor"))
 
-        Assert.Equal("K19TranslationStyleManager.Application|0|" & AddinLib.CurrentEngineStyle & "|" & Pair & "|", Received("K19TranslationStyleManager.Application"))
-        Assert.NotNull(Received("K19CommonPreferencesEditor.Application"))
+            Assert.Equal("K19TranslationStyleManager.Application|0|" & AddinLib.CurrentEngineStyle & "|" & Pair & "|", Received("K19TranslationStyleManager.Application"))
+            Assert.NotNull(Received("K19CommonPreferencesEditor.Application"))
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub J13_Help_AsksTheViewerForTheFileAndTopic()
-        Reset()
-        Dim log As String = Path.GetTempFileName()
-        Dim key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\DalleTia_Corp\KoryaV19")
-        Dim oldFolder As Object = key.GetValue("InstallFolder")
-        Environment.SetEnvironmentVariable("HELPVIEWER_LOG", log)
-        Try
-            key.SetValue("InstallFolder", "/opt/korya")
-            Ribbon.OnAddinHelp(Control("K19_AddinHelp"))
-            Assert.True(PumpUntil(Function() File.ReadAllText(log).Contains(fHelpContents_item)))
-            Ribbon.OnAddinHelp2(Control("K19_AddinHelp"))
-            Assert.True(PumpUntil(Function() File.ReadAllText(log).Contains(fHelpContents_top)))
-            Assert.Contains("AddinFiles" & fHtmlHelpFile, File.ReadAllText(log).Replace("/", "\"))
-        Finally
-            Environment.SetEnvironmentVariable("HELPVIEWER_LOG", Nothing)
-            If oldFolder Is Nothing Then key.DeleteValue("InstallFolder", False) Else key.SetValue("InstallFolder", oldFolder)
-            key.Close()
-            File.Delete(log)
-        End Try
+        OnUi(Sub()
+            Reset()
+            Dim log As String = Path.GetTempFileName()
+            Dim key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\DalleTia_Corp\KoryaV19")
+            Dim oldFolder As Object = key.GetValue("InstallFolder")
+            Environment.SetEnvironmentVariable("HELPVIEWER_LOG", log)
+            Try
+                key.SetValue("InstallFolder", "/opt/korya")
+                Ribbon.OnAddinHelp(Control("K19_AddinHelp"))
+                Assert.True(PumpUntil(Function() File.ReadAllText(log).Contains(fHelpContents_item)))
+                Ribbon.OnAddinHelp2(Control("K19_AddinHelp"))
+                Assert.True(PumpUntil(Function() File.ReadAllText(log).Contains(fHelpContents_top)))
+                Assert.Contains("AddinFiles" & fHtmlHelpFile, File.ReadAllText(log).Replace("/", "\"))
+            Finally
+                Environment.SetEnvironmentVariable("HELPVIEWER_LOG", Nothing)
+                If oldFolder Is Nothing Then key.DeleteValue("InstallFolder", False) Else key.SetValue("InstallFolder", oldFolder)
+                key.Close()
+                File.Delete(log)
+            End Try
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub EmptySelection_GivesItsMessage_AndSendsNoText()
-        Reset()
-        OpenAndSelect(NewMail("s", "text"), 4, 4)
+        OnUi(Sub()
+            Reset()
+            OpenAndSelect(NewMail("s", "text"), 4, 4)
 
-        Using closer As New DialogCloser
-            Ribbon.OnSearchTranslation(Control("K19_SearchTranslation"))
-            Assert.True(closer.Closed)
-            If closer.Message IsNot Nothing Then Assert.Equal(ERROR_NO_TEXT, closer.Message)
-        End Using
-        Assert.Equal("K19SearchTranslator.Application|0||" & Pair & "|" & AddinLib.CurrentEngineStyle, Received("K19SearchTranslator.Application"))
+            Using closer As New DialogCloser
+                Ribbon.OnSearchTranslation(Control("K19_SearchTranslation"))
+                Assert.True(closer.Closed)
+                If closer.Message IsNot Nothing Then Assert.Equal(ERROR_NO_TEXT, closer.Message)
+            End Using
+            Assert.Equal("K19SearchTranslator.Application|0||" & Pair & "|" & AddinLib.CurrentEngineStyle, Received("K19SearchTranslator.Application"))
+        End Sub)
     End Sub
 
 End Class

@@ -95,100 +95,108 @@ Public Class RibbonTests
 
     <Fact>
     Public Sub J3_PairAndStyle_ChangeTheLibrarysChoice_AndInvalidateOnlyTheStyleList()
-        Reset()
-        Try
-            Ribbon.OnSelectEngine(Control("K19_SelectEngine"), "", 1)
-            Assert.Equal(1, Ribbon.GetSelectedEnginePair(Control("K19_SelectEngine")))
-            Assert.Equal(New String() {"K19_SelectStyle"}, UI.Invalidated.ToArray())
-            ' The invalidated style list asks again, for the new pair's styles.
-            Assert.Equal(2, Ribbon.GetEngineStyleCount(Control("K19_SelectStyle")))
+        OnUi(Sub()
+            Reset()
+            Try
+                Ribbon.OnSelectEngine(Control("K19_SelectEngine"), "", 1)
+                Assert.Equal(1, Ribbon.GetSelectedEnginePair(Control("K19_SelectEngine")))
+                Assert.Equal(New String() {"K19_SelectStyle"}, UI.Invalidated.ToArray())
+                ' The invalidated style list asks again, for the new pair's styles.
+                Assert.Equal(2, Ribbon.GetEngineStyleCount(Control("K19_SelectStyle")))
 
-            UI.Invalidated.Clear()
-            Ribbon.OnSelectStyle(Control("K19_SelectStyle"), "", 1)
-            Assert.Equal(1, Ribbon.GetSelectedEngineStyle(Control("K19_SelectStyle")))
-            Assert.Equal("Technical", AddinLib.CurrentEngineStyle)
-            Assert.Empty(UI.Invalidated)
-        Finally
-            AddIn.SetEnginePairIndex(0)
-            AddIn.SetEngineStyleIndex(0)
-        End Try
+                UI.Invalidated.Clear()
+                Ribbon.OnSelectStyle(Control("K19_SelectStyle"), "", 1)
+                Assert.Equal(1, Ribbon.GetSelectedEngineStyle(Control("K19_SelectStyle")))
+                Assert.Equal("Technical", AddinLib.CurrentEngineStyle)
+                Assert.Empty(UI.Invalidated)
+            Finally
+                AddIn.SetEnginePairIndex(0)
+                AddIn.SetEngineStyleIndex(0)
+            End Try
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub J3_SourceAndTarget_InvalidateTheButtons_OnlyWhenAvailabilityChanges()
-        Reset()
-        Dim old As String = Environment.GetEnvironmentVariable("LVX_ENGINE_DATA")
-        Dim buttons As String() = {"K19_Translation1Overwrite", "K19_TranslationInsert", "K19_SendToTA", "K19_DictionaryViewer", "K19_SearchTranslation", "K19_StyleManager"}
-        Try
-            Environment.SetEnvironmentVariable("LVX_ENGINE_DATA", IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "engine-data-multi.txt"))
-            AddIn.InitializeEngines()
+        OnUi(Sub()
+            Reset()
+            Dim old As String = Environment.GetEnvironmentVariable("LVX_ENGINE_DATA")
+            Dim buttons As String() = {"K19_Translation1Overwrite", "K19_TranslationInsert", "K19_SendToTA", "K19_DictionaryViewer", "K19_SearchTranslation", "K19_StyleManager"}
+            Try
+                Environment.SetEnvironmentVariable("LVX_ENGINE_DATA", IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "engine-data-multi.txt"))
+                AddIn.InitializeEngines()
 
-            ' Korean to Japanese is installed: only the style list follows.
-            Ribbon.OnSelectSource(Control("K19_SelectSource"), "", 2)
-            Assert.Equal("Korean to Japanese", AddinLib.CurrentEnginePair)
-            Assert.Equal(New String() {"K19_SelectStyle"}, UI.Invalidated.ToArray())
+                ' Korean to Japanese is installed: only the style list follows.
+                Ribbon.OnSelectSource(Control("K19_SelectSource"), "", 2)
+                Assert.Equal("Korean to Japanese", AddinLib.CurrentEnginePair)
+                Assert.Equal(New String() {"K19_SelectStyle"}, UI.Invalidated.ToArray())
 
-            ' Korean to English is not: the buttons are invalidated and report disabled.
-            UI.Invalidated.Clear()
-            Ribbon.OnSelectTarget(Control("K19_SelectTarget"), "", 0)
-            Assert.Equal("Korean to English", AddinLib.CurrentEnginePair)
-            Assert.Equal(New String() {"K19_SelectStyle"}.Concat(buttons).ToArray(), UI.Invalidated.ToArray())
-            Assert.False(Ribbon.GetButtonEnabled(Control("K19_SendToTA")))
+                ' Korean to English is not: the buttons are invalidated and report disabled.
+                UI.Invalidated.Clear()
+                Ribbon.OnSelectTarget(Control("K19_SelectTarget"), "", 0)
+                Assert.Equal("Korean to English", AddinLib.CurrentEnginePair)
+                Assert.Equal(New String() {"K19_SelectStyle"}.Concat(buttons).ToArray(), UI.Invalidated.ToArray())
+                Assert.False(Ribbon.GetButtonEnabled(Control("K19_SendToTA")))
 
-            UI.Invalidated.Clear()
-            Ribbon.OnSelectTarget(Control("K19_SelectTarget"), "", 1)
-            Assert.Equal(New String() {"K19_SelectStyle"}.Concat(buttons).ToArray(), UI.Invalidated.ToArray())
-            Assert.True(Ribbon.GetButtonEnabled(Control("K19_SendToTA")))
-        Finally
-            Environment.SetEnvironmentVariable("LVX_ENGINE_DATA", old)
-            AddIn.LoadSettings()
-            AddIn.InitializeEngines()
-            AddIn.InitializeStyles()
-        End Try
+                UI.Invalidated.Clear()
+                Ribbon.OnSelectTarget(Control("K19_SelectTarget"), "", 1)
+                Assert.Equal(New String() {"K19_SelectStyle"}.Concat(buttons).ToArray(), UI.Invalidated.ToArray())
+                Assert.True(Ribbon.GetButtonEnabled(Control("K19_SendToTA")))
+            Finally
+                Environment.SetEnvironmentVariable("LVX_ENGINE_DATA", old)
+                AddIn.LoadSettings()
+                AddIn.InitializeEngines()
+                AddIn.InitializeStyles()
+            End Try
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub J14_OnWatch_OneModeAtATime_EnabledAndPressedFollow()
-        Reset()
-        Dim trans As RibbonControl = Control("K19_TouchTrans")
-        Dim dict As RibbonControl = Control("K19_TouchDict")
-        Try
-            Ribbon.OnWatch(trans, True)
-            Assert.True(Ribbon.TouchTrans_getPressed(trans))
+        OnUi(Sub()
+            Reset()
+            Dim trans As RibbonControl = Control("K19_TouchTrans")
+            Dim dict As RibbonControl = Control("K19_TouchDict")
+            Try
+                Ribbon.OnWatch(trans, True)
+                Assert.True(Ribbon.TouchTrans_getPressed(trans))
+                Assert.False(Ribbon.TouchDict_getPressed(dict))
+                Assert.True(Ribbon.Watch_getEnabled(trans))
+                Assert.False(Ribbon.Watch_getEnabled(dict))
+                Assert.Equal(New String() {"K19_TouchDict", "K19_TouchTrans"}, UI.Invalidated.ToArray())
+
+                Ribbon.OnWatch(dict, True)
+                Assert.False(Ribbon.TouchTrans_getPressed(trans))
+                Assert.True(Ribbon.TouchDict_getPressed(dict))
+                Assert.False(Ribbon.Watch_getEnabled(trans))
+                Assert.True(Ribbon.Watch_getEnabled(dict))
+            Finally
+                Ribbon.OnWatch(dict, False)
+            End Try
             Assert.False(Ribbon.TouchDict_getPressed(dict))
             Assert.True(Ribbon.Watch_getEnabled(trans))
-            Assert.False(Ribbon.Watch_getEnabled(dict))
-            Assert.Equal(New String() {"K19_TouchDict", "K19_TouchTrans"}, UI.Invalidated.ToArray())
-
-            Ribbon.OnWatch(dict, True)
-            Assert.False(Ribbon.TouchTrans_getPressed(trans))
-            Assert.True(Ribbon.TouchDict_getPressed(dict))
-            Assert.False(Ribbon.Watch_getEnabled(trans))
             Assert.True(Ribbon.Watch_getEnabled(dict))
-        Finally
-            Ribbon.OnWatch(dict, False)
-        End Try
-        Assert.False(Ribbon.TouchDict_getPressed(dict))
-        Assert.True(Ribbon.Watch_getEnabled(trans))
-        Assert.True(Ribbon.Watch_getEnabled(dict))
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub J14_OnTouchTrans_AndOnTouchDict_TurnTheirModeOn()
-        Reset()
-        Dim trans As RibbonControl = Control("K19_TouchTrans")
-        Dim dict As RibbonControl = Control("K19_TouchDict")
-        Try
-            Ribbon.OnTouchTrans(trans)
-            Assert.True(Ribbon.Watch_getEnabled(trans))
-            Assert.False(Ribbon.Watch_getEnabled(dict))
+        OnUi(Sub()
+            Reset()
+            Dim trans As RibbonControl = Control("K19_TouchTrans")
+            Dim dict As RibbonControl = Control("K19_TouchDict")
+            Try
+                Ribbon.OnTouchTrans(trans)
+                Assert.True(Ribbon.Watch_getEnabled(trans))
+                Assert.False(Ribbon.Watch_getEnabled(dict))
 
-            Ribbon.OnTouchDict(dict)
-            Assert.False(Ribbon.Watch_getEnabled(trans))
-            Assert.True(Ribbon.Watch_getEnabled(dict))
-        Finally
-            Ribbon.OnWatch(dict, False)
-        End Try
+                Ribbon.OnTouchDict(dict)
+                Assert.False(Ribbon.Watch_getEnabled(trans))
+                Assert.True(Ribbon.Watch_getEnabled(dict))
+            Finally
+                Ribbon.OnWatch(dict, False)
+            End Try
+        End Sub)
     End Sub
 
 End Class

@@ -1366,7 +1366,7 @@ namespace AddinCommonLibrary
 				strPath = (string)reg.GetValue(fHelpInfoName);
 				// 起動するファイルを作成
 				strFile = strPath + "\\AddinFiles" + file;
-				Help.ShowHelp(null, strFile, HelpNavigator.Topic, contents);
+				Help.ShowHelp(null, strFile, contents);
 			}
 			catch
 			{
