@@ -66,7 +66,8 @@ Public Class LaunchTests
 
             Ribbon.OnDictionaryViewer(Control("K19_DictionaryViewer"))
 
-            Assert.True(PumpUntil(Function() LookupText() = "machine"))
+            PumpUntil(Function() LookupText() = "machine")
+            Assert.Equal("machine", LookupText())
         End Sub)
     End Sub
 
