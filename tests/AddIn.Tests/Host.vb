@@ -171,7 +171,7 @@ Public Module Host
 
     ''' <summary>The open window of the given class, if any.</summary>
     Public Function OpenForm(ByVal typeName As String) As Form
-        Return Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = typeName AndAlso Not f.IsDisposed)
+        Return Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = typeName AndAlso Not f.IsDisposed AndAlso f.Visible)
     End Function
 
     ''' <summary>True when a control of the window shows the text.</summary>
