@@ -286,11 +286,11 @@ namespace DalleTia.StringUtils
 
 				// A match before the selection shifts its start. A match inside the selection
 				// changes its length instead. A match after it leaves both alone.
-				if (nPos < nSelStart)
+				if (sFormat.Length - sReplcae.Length < nSelStart)
 				{
 					nSelStart = nSelStart - nSub;
 				}
-				else if (nPos < (nSelStart + nSelLength))
+				else if (sFormat.Length - sReplcae.Length < (nSelStart + nSelLength))
 				{
 					nSelLength = nSelLength - nSub;
 				}

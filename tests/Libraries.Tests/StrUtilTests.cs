@@ -60,6 +60,12 @@ namespace Libraries.Tests
 				Assert.Equal(6, box.SelectionStart);
 				Assert.False(StrUtil.FormatTextBoxString(box, new[] { '\t' }, " "));
 			}
+			using (TextBox box = new TextBox { Text = "ab\tcdefg\th" })
+			{
+				box.SelectionStart = 5;
+				Assert.True(StrUtil.FormatTextBoxString(box, new[] { '\t' }, "  "));
+				Assert.Equal(6, box.SelectionStart);
+			}
 		}
 
 		[Fact]
