@@ -138,6 +138,11 @@ namespace TranslatorViewer.Tests
 				Assert.Equal("DejaVu Serif", txTarget.Font.Name);
 				Assert.Equal("DejaVu Sans", txSource.Font.Name);
 				Assert.Equal(14, txSource.Font.Size);
+
+				// The larger-font button asks the preferences editor, which changes the watched key.
+				Get<ToolStripMenuItem>("btFontSettingLarge").PerformClick();
+				Assert.True(Ui.PumpUntil(() => txTarget.Font.Size == 13));
+				Assert.Equal(15, txSource.Font.Size);
 			}
 			finally
 			{
