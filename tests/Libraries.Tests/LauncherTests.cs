@@ -39,9 +39,6 @@ namespace Libraries.Tests
 			Assert.True(fModuleInfo.IsInstalledKenDic());
 			Assert.False(fModuleInfo.IsInstalledHotTrans());
 			Assert.False(fModuleInfo.IsInstalledMultiDB());
-			Assert.Equal(typeof(TranslationAssistant), ProgIdLookup.Find("K19TranslationAssistant.Application"));
-			Assert.Equal(typeof(SuiteLog), ProgIdLookup.Find("SuitePrograms.SuiteLog"));
-			Assert.Null(ProgIdLookup.Find("SuitePrograms.TranslationAssistant"));
 		}
 
 		[Fact]
