@@ -116,7 +116,8 @@ namespace LVXHELPERLib
 			AppFont(langs[1], out trgName, out trgSize);
 		}
 
-		static void AppFont(string language, out string name, out int size)
+		/// <summary>A language's font: the one set under FontsKey, else the data's.</summary>
+		public static void AppFont(string language, out string name, out int size)
 		{
 			EngineLanguage lang = Data.Language(language);
 			string[] set = ((Registry.GetValue(FontsKey, language, null) as string) ?? "").Split(',');

@@ -54,9 +54,9 @@ namespace SuitePrograms
 			base.SetCommandParam(lCommand, strCommand, strLanguagePair, strStyleName);
 			foreach (EngineLanguage language in EngineData.Current.Languages)
 			{
-				string[] set = ((Registry.GetValue(XlateHelperClass.FontsKey, language.Name, null) as string) ?? "").Split(',');
-				int size = set.Length == 2 ? int.Parse(set[1]) : language.PointSize;
-				string name = set.Length == 2 ? set[0] : language.FontName;
+				string name;
+				int size;
+				XlateHelperClass.AppFont(language.Name, out name, out size);
 				if (lCommand == 1 || lCommand == -1 || lCommand == -2)
 				{
 					Registry.SetValue(XlateHelperClass.FontsKey, language.Name, name + "," + (lCommand == -2 ? language.PointSize : size + lCommand));
