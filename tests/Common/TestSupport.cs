@@ -1,6 +1,7 @@
 using System;
 using System.IO;
 using System.Linq;
+using System.Reflection;
 using System.Windows.Forms;
 using Xunit;
 
@@ -44,6 +45,18 @@ namespace Tests.Common
 			};
 			timer.Start();
 			return timer;
+		}
+
+		/// <summary>A private field of an object, such as a form's control.</summary>
+		public static T Field<T>(object owner, string name)
+		{
+			return (T)owner.GetType().GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(owner);
+		}
+
+		/// <summary>Calls a control's protected On... method, as the control does for a user's action.</summary>
+		public static void Raise(Control control, string method, EventArgs e)
+		{
+			typeof(Control).GetMethod(method, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(control, new object[] { e });
 		}
 
 		/// <summary>Pumps the message loop until the condition holds or the time is up.</summary>

@@ -31,7 +31,7 @@ namespace DictionaryViewer.Tests
                 Assert.Equal(kEJ, data.LanguagePair);
                 Assert.Contains("name='LookupRevTerm' href='#'>こんにちは</a>", data.ResultHtml);
                 Assert.Equal(new object[] { "Hello" }, Combo(f).Items.Cast<object>());
-                Assert.False(Get<ToolStripStatusLabel>(f, "lblNotFound").Available);
+                Assert.False(Ui.Field<ToolStripStatusLabel>(f, "lblNotFound").Available);
             }
             finally
             {
@@ -46,7 +46,7 @@ namespace DictionaryViewer.Tests
             DictionaryBrowserLightForm f = Launch("zebra", kEJ);
             try
             {
-                Assert.True(Get<ToolStripStatusLabel>(f, "lblNotFound").Available);
+                Assert.True(Ui.Field<ToolStripStatusLabel>(f, "lblNotFound").Available);
                 Assert.Empty(History(f));
                 Assert.Empty(Combo(f).Items);
             }
@@ -64,7 +64,7 @@ namespace DictionaryViewer.Tests
             try
             {
                 f.SetCommandParam(0, "", kEJ, "General");
-                Assert.False(Get<ToolStripStatusLabel>(f, "lblNotFound").Available);
+                Assert.False(Ui.Field<ToolStripStatusLabel>(f, "lblNotFound").Available);
                 Assert.Empty(History(f));
             }
             finally
@@ -82,8 +82,8 @@ namespace DictionaryViewer.Tests
             {
                 f.SetCommandParam(0, "world", kEJ, "General");
                 f.SetCommandParam(0, "book", kEJ, "General");
-                ToolStripButton back = Get<ToolStripButton>(f, "btGoBack");
-                ToolStripButton forward = Get<ToolStripButton>(f, "btGoForward");
+                ToolStripButton back = Ui.Field<ToolStripButton>(f, "btGoBack");
+                ToolStripButton forward = Ui.Field<ToolStripButton>(f, "btGoForward");
                 Assert.True(back.Enabled);
                 Assert.False(forward.Enabled);
 
@@ -120,17 +120,17 @@ namespace DictionaryViewer.Tests
                 DictionaryBrowserLightForm f = Launch(null, null);
                 try
                 {
-                    Get<ToolStripMenuItem>(f, "menuQuick").PerformClick();
+                    Ui.Field<ToolStripMenuItem>(f, "menuQuick").PerformClick();
                     f.SetCommandParam(0, "hello", kEJ, "General");
                     Assert.Equal(LOOKUPMODETYPE.LOOKUP_QUICK, History(f).Last().LookupType);
-                    Assert.Equal("クイック辞書", Get<ToolStripDropDownButton>(f, "btSelectDictionary").Text);
+                    Assert.Equal("クイック辞書", Ui.Field<ToolStripDropDownButton>(f, "btSelectDictionary").Text);
 
                     f.SetCommandParam(0, "こんにちは", "Japanese to Korean", "General");
                     LookupData data = History(f).Last();
                     Assert.Equal(LOOKUPMODETYPE.LOOKUP_TRANSLATION, data.LookupType);
                     Assert.Equal("Japanese to Korean", data.LanguagePair);
                     Assert.Contains("안녕하세요", data.ResultHtml);
-                    Assert.True(Get<ToolStripMenuItem>(f, "menuTranslate").Checked);
+                    Assert.True(Ui.Field<ToolStripMenuItem>(f, "menuTranslate").Checked);
                     Assert.Equal(LOOKUPMODETYPE.GENERAL_RECORD_SEARCH, DictionaryBrowserLightHelper.LookupType);
                 }
                 finally
@@ -148,7 +148,7 @@ namespace DictionaryViewer.Tests
             using (new QuickDictionary())
             {
                 DictionaryBrowserLightForm f = Launch(null, null);
-                Get<ToolStripMenuItem>(f, "menuQuick").PerformClick();
+                Ui.Field<ToolStripMenuItem>(f, "menuQuick").PerformClick();
                 f.Location = new Point(30, 40);
                 f.Size = new Size(320, 250);
                 f.Close();
@@ -156,7 +156,7 @@ namespace DictionaryViewer.Tests
                 f = Launch(null, null);
                 try
                 {
-                    Assert.True(Get<ToolStripMenuItem>(f, "menuQuick").Checked);
+                    Assert.True(Ui.Field<ToolStripMenuItem>(f, "menuQuick").Checked);
                     Assert.Equal(LOOKUPMODETYPE.LOOKUP_QUICK, DictionaryBrowserLightHelper.LookupType);
                     Assert.Equal(new Point(30, 40), f.Location);
                     Assert.Equal(new Size(320, 250), f.Size);
@@ -191,7 +191,7 @@ namespace DictionaryViewer.Tests
                 DictionaryBrowserLightForm f = Launch(null, null);
                 try
                 {
-                    Get<ToolStripMenuItem>(f, "menuKenkyusha").PerformClick();
+                    Ui.Field<ToolStripMenuItem>(f, "menuKenkyusha").PerformClick();
                     f.SetCommandParam(0, "本", kEJ, "General");
                     Assert.Equal("Japanese to English", History(f).Single().LanguagePair);
                 }
@@ -210,8 +210,8 @@ namespace DictionaryViewer.Tests
                 DictionaryBrowserLightForm f = Launch(null, null);
                 try
                 {
-                    return string.Format("Kenkyusha {0}, Quick {1}", Get<ToolStripMenuItem>(f, "menuKenkyusha").Available,
-                        Get<ToolStripMenuItem>(f, "menuQuick").Available);
+                    return string.Format("Kenkyusha {0}, Quick {1}", Ui.Field<ToolStripMenuItem>(f, "menuKenkyusha").Available,
+                        Ui.Field<ToolStripMenuItem>(f, "menuQuick").Available);
                 }
                 finally
                 {
@@ -229,10 +229,10 @@ namespace DictionaryViewer.Tests
             {
                 DataObject text = new DataObject(DataFormats.Text, "book");
                 DragEventArgs enter = new DragEventArgs(text, 0, 0, 0, DragDropEffects.All, DragDropEffects.None);
-                Raise(f, "OnDragEnter", enter);
+                Ui.Raise(f, "OnDragEnter", enter);
                 Assert.Equal(DragDropEffects.Copy, enter.Effect);
 
-                Raise(f, "OnDragDrop", new DragEventArgs(text, 0, 0, 0, DragDropEffects.All, DragDropEffects.Copy));
+                Ui.Raise(f, "OnDragDrop", new DragEventArgs(text, 0, 0, 0, DragDropEffects.All, DragDropEffects.Copy));
                 Assert.Equal("book", History(f).Single().QueryText);
             }
             finally
@@ -255,22 +255,12 @@ namespace DictionaryViewer.Tests
 
         static LookupDatas History(Form f)
         {
-            return Get<LookupDatas>(f, "fLookupDatas");
+            return Ui.Field<LookupDatas>(f, "fLookupDatas");
         }
 
         static ToolStripComboBox Combo(Form f)
         {
-            return Get<ToolStripComboBox>(f, "txSource");
-        }
-
-        static T Get<T>(object o, string field)
-        {
-            return (T)o.GetType().GetField(field, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(o);
-        }
-
-        static void Raise(Form f, string method, EventArgs e)
-        {
-            typeof(Control).GetMethod(method, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(f, new object[] { e });
+            return Ui.Field<ToolStripComboBox>(f, "txSource");
         }
 
         /// <summary>Installs the quick dictionary (the product key's install folder with its search module) while in use.</summary>

@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Drawing;
 using System.Linq;
-using System.Reflection;
 using System.Threading;
 using System.Windows.Forms;
 using DalleTia.Interfaces;
@@ -44,7 +43,7 @@ namespace TranslatorViewer.Tests
 
 		T Get<T>(string name)
 		{
-			return (T)typeof(TranslationAssistantLightForm).GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(fForm);
+			return Ui.Field<T>(fForm, name);
 		}
 
 		bool Translating { get { return Get<Translator>("fTranslator").Translating; } }
@@ -118,7 +117,7 @@ namespace TranslatorViewer.Tests
 			technical.PerformClick();
 			Assert.True(technical.Checked);
 			Assert.Equal("技術", btTranslateStyle.Text);
-			Assert.Equal("Technical", typeof(XlateHelperClass).GetField("fStyle", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(Get<XlateHelperClass>("fXlateHelper")));
+			Assert.Equal("Technical", Ui.Field<string>(Get<XlateHelperClass>("fXlateHelper"), "fStyle"));
 			Get<ToolStripButton>("btTranslate").PerformClick();
 			Assert.True(Ui.PumpUntil(Finished));
 			Assert.Equal("hello world.", Get<TextBox>("txTarget").Text);
@@ -186,7 +185,7 @@ namespace TranslatorViewer.Tests
 			Get<TextBox>("txTarget").Select(5, 2);
 			Get<ToolStripButton>("btLookup").PerformClick();
 			DictionaryBrowserLightForm dictionary = Application.OpenForms.OfType<DictionaryBrowserLightForm>().Single();
-			Assert.Equal("世界", ((ToolStripComboBox)typeof(DictionaryBrowserLightForm).GetField("txSource", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(dictionary)).Text);
+			Assert.Equal("世界", Ui.Field<ToolStripComboBox>(dictionary, "txSource").Text);
 		}
 
 		[Fact]
@@ -194,16 +193,11 @@ namespace TranslatorViewer.Tests
 		{
 			Launch(null, EJ);
 			DragEventArgs e = new DragEventArgs(new DataObject(DataFormats.Text, "Good morning."), 0, 0, 0, DragDropEffects.All, DragDropEffects.None);
-			Raise("OnDragEnter", e);
+			Ui.Raise(fForm, "OnDragEnter", e);
 			Assert.Equal(DragDropEffects.Copy, e.Effect);
-			Raise("OnDragDrop", e);
+			Ui.Raise(fForm, "OnDragDrop", e);
 			Assert.True(Ui.PumpUntil(Finished));
 			Assert.Equal("おはよう。", Get<TextBox>("txTarget").Text);
-		}
-
-		void Raise(string method, DragEventArgs e)
-		{
-			typeof(Control).GetMethod(method, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(fForm, new object[] { e });
 		}
 	}
 }
