@@ -1012,7 +1012,7 @@ ErrorManage:
         End If
 
         Dim MyItem As Outlook.Inspector
-        Dim Mail As Outlook.MailItem
+        Dim Mail As Object
         Dim myWordApp As Translation.Application
 
         ' For anything but a note, text selected in the item's Word editor takes precedence over

@@ -17,20 +17,26 @@ Public Class ItemTranslationTests
             Reset()
             Dim mail As Outlook.MailItem = NewMail("  Greeting  ", "hello world")
             Dim note As New Outlook.OutlookItem(App, Outlook.OlObjectClass.olNote) With {.Subject = "memo", .Body = "good morning"}
+            Dim appointment As New Outlook.OutlookItem(App, Outlook.OlObjectClass.olAppointment) With {.Subject = "Doctor", .Body = "good night"}
             note.Save()
+            appointment.Save()
             App.ActiveExplorer().AddToSelection(mail)
             App.ActiveExplorer().AddToSelection(note)
+            App.ActiveExplorer().AddToSelection(appointment)
             Dim copies As List(Of Outlook.OutlookItem) = Added()
 
             Ribbon.OnTranslationOverwrite2(Control("K19_Translation1Overwrite"))
 
-            Assert.Equal(2, copies.Count)
+            Assert.Equal(3, copies.Count)
             Assert.Equal("[J]Greeting", copies(0).Subject)
             Assert.Equal(EngineTranslation("hello world"), copies(0).Body)
             Assert.Equal("memo", copies(1).Subject)
             Assert.Equal(EngineTranslation("good morning"), copies(1).Body)
+            Assert.Equal(Outlook.OlObjectClass.olAppointment, copies(2).Class)
+            Assert.Equal("[J]Doctor", copies(2).Subject)
+            Assert.Equal(EngineTranslation("good night"), copies(2).Body)
             Assert.Equal("hello world", mail.Body)
-            Assert.Equal(2, App.Inspectors.Count)
+            Assert.Equal(3, App.Inspectors.Count)
         End Sub)
     End Sub
 
