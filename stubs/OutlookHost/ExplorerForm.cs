@@ -58,7 +58,7 @@ namespace OutlookHost
 		public FlowLayoutPanel Toolbar { get; }
 
 		static string[] Columns(Outlook.OutlookItem item) =>
-			new[] { item.Subject, item.Class.ToString(), item.Body.Replace('\r', ' ').Replace('\v', ' ') };
+			new[] { item.Subject, item.Class.ToString(), item.Body.Replace('\r', ' ').Replace('\v', ' ').Replace('\n', ' ') };
 
 		internal void ShowRibbon(RibbonView ribbon)
 		{

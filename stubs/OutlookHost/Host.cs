@@ -1,7 +1,7 @@
 // Stand-in for Outlook as the add-in's host program: it loads the add-in as Outlook and VSTO do (the
 // VSTO stand-in's Factory, the add-in's constructor with the host's services, its initialisation, the
 // ribbon object and its XML per ribbon ID, Ribbon_Load, Startup), shows the explorer with the items of
-// a folder and an inspector per opened item, refreshes a ribbon control when the add-in invalidates
+// a folder and an inspector per opened item, refreshes a ribbon control after the add-in invalidates
 // it, pumps WPF's dispatcher from its message loop as Office's loop does, and raises Shutdown on close.
 // Start: OutlookHost.exe <items folder> [Outlook version, e.g. 12.0.0.6423 for Outlook 2007's toolbar].
 using System;
@@ -35,6 +35,7 @@ namespace OutlookHost
 
 		readonly List<RibbonView> fViews = new List<RibbonView>();
 		readonly Dictionary<string, string> fRibbonXml = new Dictionary<string, string>();
+		readonly List<string> fInvalid = new List<string>();
 		Timer fPump;
 		bool fShutDown;
 
@@ -100,11 +101,26 @@ namespace OutlookHost
 			return view;
 		}
 
-		// The add-in asks for the control's callbacks to be called again, in every window that shows it.
+		// The add-in asks for the control's callbacks to be called again, in every window that shows it. As
+		// Office does, the control is only marked; the marked controls are refreshed from the message loop,
+		// once the add-in's running callback has returned.
 		public void InvalidateControl(string ControlID)
 		{
+			if (fInvalid.Count == 0)
+				Explorer.BeginInvoke(new Action(RefreshInvalid));
+			if (!fInvalid.Contains(ControlID))
+				fInvalid.Add(ControlID);
+		}
+
+		void RefreshInvalid()
+		{
+			string[] ids = fInvalid.ToArray();
+			fInvalid.Clear();
 			foreach (RibbonView view in fViews.ToArray())
-				view.Refresh(ControlID);
+			{
+				foreach (string id in ids)
+					view.Refresh(id);
+			}
 		}
 
 		public object GetService(Type serviceType) => serviceType == typeof(IHostItemProvider) ? this : null;

@@ -123,12 +123,7 @@ namespace OutlookHost
 			fUpdating = true;
 			try
 			{
-				string getEnabled = Attr(element, "getEnabled");
-				if (getEnabled != null)
-					control.Enabled = Convert.ToBoolean(Call(getEnabled, ribbonControl));
-				string getPressed = Attr(element, "getPressed");
-				if (getPressed != null && control is CheckBox toggle)
-					toggle.Checked = Convert.ToBoolean(Call(getPressed, ribbonControl));
+				// A drop-down's items first: its getEnabled may read what getItemCount has just refreshed.
 				if (control is ComboBox list)
 				{
 					list.Items.Clear();
@@ -138,6 +133,12 @@ namespace OutlookHost
 					int selected = Convert.ToInt32(Call(Attr(element, "getSelectedItemIndex"), ribbonControl));
 					list.SelectedIndex = selected >= 0 && selected < count ? selected : -1;
 				}
+				string getEnabled = Attr(element, "getEnabled");
+				if (getEnabled != null)
+					control.Enabled = Convert.ToBoolean(Call(getEnabled, ribbonControl));
+				string getPressed = Attr(element, "getPressed");
+				if (getPressed != null && control is CheckBox toggle)
+					toggle.Checked = Convert.ToBoolean(Call(getPressed, ribbonControl));
 			}
 			finally
 			{

@@ -54,12 +54,34 @@ namespace OutlookHost.Tests
 			Assert.Equal(new[] { "English → 日本語", "日本語 → English" }, Items(pairs));
 			Assert.Equal(0, pairs.SelectedIndex);
 			pairs.SelectedIndex = 1;
+			Application.DoEvents();
 			Assert.Equal(new[] { "一般", "技術" }, Items((ComboBox)fHost.Explorer.Ribbon.Find("K19_SelectStyle")));
 			fHost.Shutdown();
 			Assert.True(fHost.Explorer.IsDisposed);
 
 			Start(Host.Outlook2010);
 			Assert.Equal(1, ((ComboBox)fHost.Explorer.Ribbon.Find("K19_SelectEngine")).SelectedIndex);
+		}
+
+		// J3: with more than two pairs, the buttons and the style list follow the source and target
+		// once the host refreshes them: disabled for a pair the engine lacks, enabled again for one it has.
+		[Fact]
+		public void UnavailablePairDisablesTheButtons_AnAvailableOneEnablesThemAgain()
+		{
+			using (new EngineDataFile(EngineDataFile.Multi))
+			{
+				RibbonView ribbon = Start(Host.Outlook2010).Explorer.Ribbon;
+				((ComboBox)ribbon.Find("K19_SelectSource")).SelectedIndex = 2;
+				((ComboBox)ribbon.Find("K19_SelectTarget")).SelectedIndex = 0;
+				Application.DoEvents();
+				Assert.False(ribbon.Find("K19_Translation1Overwrite").Enabled);
+				Assert.False(ribbon.Find("K19_SelectStyle").Enabled);
+
+				((ComboBox)ribbon.Find("K19_SelectTarget")).SelectedIndex = 1;
+				Application.DoEvents();
+				Assert.True(ribbon.Find("K19_Translation1Overwrite").Enabled);
+				Assert.True(ribbon.Find("K19_SelectStyle").Enabled);
+			}
 		}
 
 		// J15: as Outlook 2007 the explorer shows the add-in's toolbar; its pair combo switches the
@@ -101,6 +123,7 @@ namespace OutlookHost.Tests
 			Application.DoEvents();
 			CheckBox touch = (CheckBox)inspector.Ribbon.Find("K19_TouchTrans");
 			touch.Checked = true;
+			Application.DoEvents();
 			Assert.False(inspector.Ribbon.Find("K19_TouchDict").Enabled);
 			TextBox editor = inspector.Editor;
 			System.Drawing.Point at = editor.GetPositionFromCharIndex(1);
