@@ -400,8 +400,8 @@ Partial Public Class OutlookRibbon
             Exit Function
         End If
 
-        Dim mItem As Microsoft.Office.Interop.Outlook.MailItem
-        mItem = CType(selItem.Item(1), Microsoft.Office.Interop.Outlook.MailItem)
+        Dim mItem As Object
+        mItem = selItem.Item(1)
 
 
         Dim myInspector As Microsoft.Office.Interop.Outlook.Inspector

@@ -380,7 +380,7 @@ Partial Public Class ThisAddIn
         Dim strSelText As String = ""
 
         Dim MyItem As Outlook.Inspector
-        Dim Mail As Outlook.MailItem
+        Dim Mail As Object
         Dim myWordApp As Translation.Application
 
         Dim mySel As Outlook.Selection

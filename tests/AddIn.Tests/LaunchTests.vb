@@ -1,5 +1,6 @@
 Imports System.IO
 Imports k19Outlook2010AddIn
+Imports Outlook = Microsoft.Office.Interop.Outlook
 Imports Word = Microsoft.Office.Interop.Word
 
 ''' <summary>J7-J13: the ribbon's commands reach their programs with the selected text.</summary>
@@ -43,6 +44,24 @@ Public Class LaunchTests
             Ribbon.OnSendToTA2(Control("K19_SendToTA"))
 
             Assert.StartsWith("K19TranslationAssistant.Application|0|good morning|", Received("K19TranslationAssistant.Application"))
+        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub J7_J9_FromTheExplorer_AnAppointmentsSelectionIsSentAndLookedUp()
+        OnUi(Sub()
+            Reset()
+            Dim appointment As New Outlook.OutlookItem(App, Outlook.OlObjectClass.olAppointment) With {.Subject = "Greeting", .Body = "hello world now"}
+            appointment.Save()
+            App.ActiveExplorer().AddToSelection(appointment)
+            OpenAndSelect(appointment, 6, 11)
+
+            Ribbon.OnSendToTA2(Control("K19_SendToTA"))
+            Ribbon.OnDictionaryViewer2(Control("K19_DictionaryViewer"))
+
+            Assert.StartsWith("K19TranslationAssistant.Application|0|world|", Received("K19TranslationAssistant.Application"))
+            PumpUntil(Function() LookupText() = "world")
+            Assert.Equal("world", LookupText())
         End Sub)
     End Sub
 
