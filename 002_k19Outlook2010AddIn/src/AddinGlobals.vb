@@ -14,7 +14,7 @@ Public Module AddinGlobals
     Public Const ERROR_NOT_TRANS_ITEM As String = "メッセージ,RSS,投稿,予定,連絡先,仕事,メモ以外は翻訳できません。"
     Public Const ERROR_NO_TEXT As String = "翻訳するテキストを選択してください。"
 
-    ' Word's line break (vertical tab); also the index of the help button in ToolBarAtribute.
+    ' Word's line break (vertical tab).
     Public Const lvxCodeCR As Integer = 11
     ' Word's paragraph mark.
     Public Const lvxCodeCRLF As Integer = 13

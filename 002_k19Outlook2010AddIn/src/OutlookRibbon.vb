@@ -300,30 +300,30 @@ Partial Public Class OutlookRibbon
     Public Function GetTranslationOverwriteEnabled() As Boolean
         On Error Resume Next
         Dim app As Microsoft.Office.Interop.Word.Application
-        ' Only the first open inspector's Word editor is checked, which is not necessarily the
-        ' active one. Errors from these interop calls are suppressed.
-        app = CType(fThisAddin.Application.Inspectors.Item(1).WordEditor.Application, Word.Application)
+        ' The active inspector's Word editor is checked. Errors from these interop calls are
+        ' suppressed, and one in the test below resumes into its Then branch, which disables.
+        app = CType(fThisAddin.Application.ActiveInspector.WordEditor.Application, Word.Application)
         Dim doc As Microsoft.Office.Interop.Word.Document
         doc = app.ActiveDocument
         ' A protected document cannot be edited in place. In that case the command reports
         ' disabled even when an engine is available.
-        If doc.ProtectionType = Word.WdProtectionType.wdNoProtection Then
-            Return IsEngineEnable
-        Else
+        If doc.ProtectionType <> Word.WdProtectionType.wdNoProtection Then
             Return False
+        Else
+            Return IsEngineEnable
         End If
     End Function
 
     Public Function GetTranslationInsertEnabled() As Boolean
         On Error Resume Next
         Dim app As Microsoft.Office.Interop.Word.Application
-        app = CType(fThisAddin.Application.Inspectors.Item(1).WordEditor.Application, Word.Application)
+        app = CType(fThisAddin.Application.ActiveInspector.WordEditor.Application, Word.Application)
         Dim doc As Microsoft.Office.Interop.Word.Document
         doc = app.ActiveDocument
-        If doc.ProtectionType = Word.WdProtectionType.wdNoProtection Then
-            Return IsEngineEnable
-        Else
+        If doc.ProtectionType <> Word.WdProtectionType.wdNoProtection Then
             Return False
+        Else
+            Return IsEngineEnable
         End If
     End Function
 

@@ -254,13 +254,13 @@ Partial Public Class ThisAddIn
         End With
 
         ' AddinHelp
-        g_BtnAddinHelp = CType(g_CommandBar.Controls.Add(atr.ControlTypes(lvxCodeCR), , atr.ControlKeys(lvxCodeCR), , True), Office.CommandBarButton)
+        g_BtnAddinHelp = CType(g_CommandBar.Controls.Add(atr.ControlTypes(11), , atr.ControlKeys(11), , True), Office.CommandBarButton)
         With g_BtnAddinHelp
-            .Caption = atr.ControlCaptions(lvxCodeCR)
-            .Tag = atr.ControlKeys(lvxCodeCR)
-            .Style = CInt(atr.ControlStyles(lvxCodeCR))
-            .Parameter = CStr(atr.ControlParams(lvxCodeCR))
-            .BeginGroup = atr.ControlBeginGroups(lvxCodeCR)
+            .Caption = atr.ControlCaptions(11)
+            .Tag = atr.ControlKeys(11)
+            .Style = CInt(atr.ControlStyles(11))
+            .Parameter = CStr(atr.ControlParams(11))
+            .BeginGroup = atr.ControlBeginGroups(11)
             .Picture = PictureConverter.ResourcePictureDisp("AddinHelp")
         End With
 
@@ -425,15 +425,15 @@ Partial Public Class ThisAddIn
 
         Dim strSelText As String = ""
 
-        ' Reads the first inspector in the collection. Under On Error Resume Next, a failure
-        ' leaves the empty result.
-        If Application.Inspectors(1).WordEditor.Application.ActiveDocument Is Nothing Then
+        ' Reads the active inspector. Under On Error Resume Next, a failure leaves the empty
+        ' result.
+        If Application.ActiveInspector.WordEditor.Application.ActiveDocument Is Nothing Then
             MsgBox(ERROR_NO_TEXT, MsgBoxStyle.Information, AddinName)
             Return strSelText
         End If
 
         Dim MyNewApp As Translation.Application
-        MyNewApp = Application.Inspectors(1).WordEditor.Application
+        MyNewApp = Application.ActiveInspector.WordEditor.Application
 
         If MyNewApp.Selection.Text.Length = 0 Then
             MsgBox(ERROR_NO_TEXT, MsgBoxStyle.Information, AddinName)

@@ -3,7 +3,7 @@ Imports Office = Microsoft.Office.Core
 ''' <summary>
 ''' The Outlook 2007 toolbar's controls, by index: 0 engine pair, 1 source, 2 target, 3 style,
 ''' 4 overwrite, 5 insert, 6 translation assistant, 7 dictionary, 8 search translation, 9 speech,
-''' 10 style manager, 11 (lvxCodeCR) help.
+''' 10 style manager, 11 help.
 ''' </summary>
 Public Class ToolBarAtribute
 

@@ -49,6 +49,16 @@ Public Class InspectorTranslationTests
 
             Assert.Equal(Body, doc.Content.Text)
             Assert.True(PumpUntil(Function() Shows(OpenForm("TranslationAssistantLightForm"), EngineTranslation("hello world"))))
+
+            ' With another item's window opened first, the active item's protection is what counts.
+            doc.ProtectionType = Word.WdProtectionType.wdNoProtection
+            Dim active As Word.Document = OpenAndSelect(NewMail("t", Body), 16, 28)
+            active.ProtectionType = Word.WdProtectionType.wdAllowOnlyReading
+
+            Ribbon.OnTranslationInsert(Control("K19_TranslationInsert"))
+
+            Assert.Equal(Body, active.Content.Text)
+            Assert.True(PumpUntil(Function() Shows(OpenForm("TranslationAssistantLightForm"), EngineTranslation("good morning"))))
         End Sub)
     End Sub
 

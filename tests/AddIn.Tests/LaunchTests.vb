@@ -32,6 +32,11 @@ Public Class LaunchTests
             Ribbon.OnSendToTA(Control("K19_SendToTA"))
 
             Assert.Equal("K19TranslationAssistant.Application|0|hello world|" & Pair & "|" & AddinLib.CurrentEngineStyle, Received("K19TranslationAssistant.Application"))
+
+            ' A window opened later is the active one, and its selection is sent.
+            SelectInInspector("good morning")
+            Ribbon.OnSendToTA(Control("K19_SendToTA"))
+            Assert.StartsWith("K19TranslationAssistant.Application|0|good morning|", Received("K19TranslationAssistant.Application"))
         End Sub)
     End Sub
 
