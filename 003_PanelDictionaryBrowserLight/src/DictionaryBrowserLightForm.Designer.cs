@@ -293,6 +293,7 @@ namespace Panel.DictionaryBrowserLight
             this.webResultView.TabIndex = 0;
             this.webResultView.WebBrowserShortcutsEnabled = false;
             this.webResultView.PreviewKeyDown += new System.Windows.Forms.PreviewKeyDownEventHandler(this.webResultView_PreviewKeyDown);
+            this.webResultView.DocumentCompleted += new System.Windows.Forms.WebBrowserDocumentCompletedEventHandler(this.webResultView_DocumentCompleted);
             // 
             // webContextMenu
             // 

@@ -238,10 +238,14 @@ namespace Panel.DictionaryBrowserLight
                 while (strCode == "Japanese")
                 {
                     // 表示している英和辞書のメニューが存在するかを判定
-                    if (ar.Length >= i)
+                    if (ar.Length > i)
                     {
                         strCode = (string)ar.GetValue(i);
                         i++;
+                    }
+                    else
+                    {
+                        break;
                     }
                 }
                 // 初回起動都市の英→日 辞書を読み込む
@@ -280,14 +284,14 @@ namespace Panel.DictionaryBrowserLight
         #endregion
 
         /// <summary>
-        /// A dictionary that is not installed is hidden from the menu, and lookup falls back to
-        /// translation.
+        /// A dictionary that is not installed is hidden from the menu, and a lookup set to it falls
+        /// back to translation.
         /// </summary>
         private void CheckComponent()
         {
             m_installKenDic = fModuleInfo.IsInstalledKenDic();
             menuKenkyusha.Visible = m_installKenDic;
-            if (!m_installKenDic)
+            if (!m_installKenDic && fCurrentLookupType == LOOKUPMODETYPE.LOOKUP_KENKYUSHA)
             {
                 menuKenkyusha.Checked = false;
                 menuTranslate.Checked = true;
@@ -304,7 +308,7 @@ namespace Panel.DictionaryBrowserLight
                 installQuickDic = File.Exists(packagePath);
             }
             menuQuick.Visible = installQuickDic;
-            if (!installQuickDic)
+            if (!installQuickDic && fCurrentLookupType == LOOKUPMODETYPE.LOOKUP_QUICK)
             {
                 menuQuick.Checked = false;
                 menuTranslate.Checked = true;
@@ -847,7 +851,13 @@ namespace Panel.DictionaryBrowserLight
             result.Append(kEndBody);
             result.Append(kEndHtml);
 
+            // The new document loads after this returns; its click handler is attached when
+            // loading completes.
             webResultView.DocumentText = result.ToString();
+        }
+
+        private void webResultView_DocumentCompleted(object sender, WebBrowserDocumentCompletedEventArgs e)
+        {
             if (webResultView.Document != null)
             {
                 webResultView.Document.Click += Document_Click;

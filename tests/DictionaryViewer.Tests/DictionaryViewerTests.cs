@@ -160,12 +160,18 @@ namespace DictionaryViewer.Tests
                     Assert.Equal(LOOKUPMODETYPE.LOOKUP_QUICK, DictionaryBrowserLightHelper.LookupType);
                     Assert.Equal(new Point(30, 40), f.Location);
                     Assert.Equal(new Size(320, 250), f.Size);
+                    Ui.Field<ToolStripMenuItem>(f, "menuKenkyusha").PerformClick();
                 }
                 finally
                 {
                     f.Close();
                 }
             }
+
+            // Kenkyusha stays chosen without the quick dictionary.
+            DictionaryBrowserLightForm k = Launch(null, null);
+            k.Close();
+            Assert.Equal(LOOKUPMODETYPE.LOOKUP_KENKYUSHA, DictionaryBrowserLightHelper.LookupType);
         }
 
         // J17: the Kenkyusha and quick dictionaries are offered only when installed.
