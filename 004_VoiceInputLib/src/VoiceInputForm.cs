@@ -279,14 +279,14 @@ namespace VoiceInputLib
         /// <param name="e"></param>
         private void toolButtonLanguagePairMenu_Click(object sender, EventArgs e)
         {
-            // SetPair runs before the mic is unchecked, so any text already collected goes to the
-            // translation assistant with the newly chosen pair and style.
-            string clickedPair = fLanguagePairMenu.ClickedLanguagePair(sender);
-            SetPair(clickedPair, false);
+            // The mic is unchecked before SetPair, so any text already collected goes to the
+            // translation assistant with the pair and style it was spoken in.
             if (Mic.Checked)
             {
                 Mic.Checked = false;
             }
+            string clickedPair = fLanguagePairMenu.ClickedLanguagePair(sender);
+            SetPair(clickedPair, false);
         }
         /// <summary>
         /// Pairの中から一つ選択
@@ -336,9 +336,9 @@ namespace VoiceInputLib
             //音声認識のため、日本語か英語かで聞き取る言語を分ける
             if (fRecInfo.Count > 0 && fRecInfo.ContainsKey(fSourceLanguage))
             {
-                if (InitializeSpeech(fRecInfo[fSourceLanguage]))
+                VoiceInputEnable = InitializeSpeech(fRecInfo[fSourceLanguage]);
+                if (VoiceInputEnable)
                 {
-                    VoiceInputEnable = true;
                     //マイクボタンを押してください
                     SetStateText(VoiceInputForm.lvxMSG4);
                 }
@@ -519,6 +519,7 @@ namespace VoiceInputLib
                 // false.
                 RegistryKey regKey = Registry.LocalMachine.OpenSubKey(fHelpInfoKey);
                 object obj = regKey.GetValue(fHelpInfoName);
+                regKey.Close();
                 string folderPath = (string)obj;
 
                 // For an install folder "D:\App" this gives

@@ -62,6 +62,25 @@ namespace VoiceInput.Tests
 
 			mic.Checked = false;
 			Assert.Equal(new[] { "K19TranslationAssistant.Application|0|Hello world,this is a pen.|English to Japanese|Business" }, SuiteLog.Received);
+
+			// A larger window stretches the text box; the status box keeps its height above it.
+			TextBox state = Find<TextBox>("State"), source = Find<TextBox>("Source");
+			int stateHeight = state.Height, sourceHeight = source.Height;
+			fForm.Height += 100;
+			Assert.Equal(stateHeight, state.Height);
+			Assert.Equal(sourceHeight + 100, source.Height);
+		}
+
+		[Fact]
+		public void AnotherPairPickedWhileListeningSendsTheTextWithThePairItWasSpokenIn()
+		{
+			Launch("en-US;ja-JP", "English to Japanese", "General", "Hello world.");
+			Assert.True(Ui.PumpUntil(() => Find<TextBox>("Source").Text == "Hello world."));
+
+			ToolStripDropDownButton pairs = Ui.Field<ToolStripDropDownButton>(fForm, "toolButtonLanguagePair");
+			pairs.DropDownItems.Cast<ToolStripItem>().Single(i => (string)i.Tag == "Japanese to English").PerformClick();
+
+			Assert.Equal(new[] { "K19TranslationAssistant.Application|0|Hello world.|English to Japanese|General" }, SuiteLog.Received);
 		}
 
 		[Fact]
