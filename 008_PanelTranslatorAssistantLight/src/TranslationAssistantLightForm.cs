@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.ComponentModel;
 using System.Data;
 using System.Drawing;
+using System.Linq;
 using System.Reflection;
 using System.Text;
 using System.Windows.Forms;
@@ -79,10 +80,14 @@ namespace Panel.TranslatorAssistantLight
 				// restored.
 				while (srcLanguage == "Japanese")
 				{
-					if (filterableLanguages.Length >= srcLanguageCount)
+					if (filterableLanguages.Length > srcLanguageCount)
 					{
 						srcLanguage = (string)filterableLanguages.GetValue(srcLanguageCount);
 						srcLanguageCount++;
+					}
+					else
+					{
+						break;
 					}
 				}
 				fCurrentLanguagePair = srcLanguage + " to Japanese";
@@ -530,6 +535,7 @@ namespace Panel.TranslatorAssistantLight
 				}
 				catch
 				{
+					fTranslator.TranslationProgressEvent -= new EventHandler<TranslationProgressEventArgs>(fTranslator_TranslationProgressEvent);
 					progressTranslation.Visible = false;
 					btLanguagePair.Enabled = true;
 					btTranslateStyle.Enabled = true;
@@ -776,7 +782,7 @@ namespace Panel.TranslatorAssistantLight
 
 		private void miPrint_Click(object sender, EventArgs e)
 		{
-			WebBrowser webBrowser = (WebBrowser)GetActiveControl();
+			WebBrowser webBrowser = tabViewer.SelectedTab.Controls.OfType<WebBrowser>().FirstOrDefault();
 			if (webBrowser != null && webBrowser.Document != null)
 			{
 				ChangeColor(false);
@@ -786,7 +792,7 @@ namespace Panel.TranslatorAssistantLight
 
 		private void miPreview_Click(object sender, EventArgs e)
 		{
-			WebBrowser webBrowser = (WebBrowser)GetActiveControl();
+			WebBrowser webBrowser = tabViewer.SelectedTab.Controls.OfType<WebBrowser>().FirstOrDefault();
 			if (webBrowser != null && webBrowser.Document != null)
 			{
 				ChangeColor(false);
@@ -796,7 +802,7 @@ namespace Panel.TranslatorAssistantLight
 
 		private void miPrinterSetteings_Click(object sender, EventArgs e)
 		{
-			WebBrowser webBrowser = (WebBrowser)GetActiveControl();
+			WebBrowser webBrowser = tabViewer.SelectedTab.Controls.OfType<WebBrowser>().FirstOrDefault();
 			if (webBrowser != null && webBrowser.Document != null)
 			{
 				webBrowser.ShowPageSetupDialog();

@@ -59,10 +59,10 @@ namespace Panel.TranslatorAssistantLight
 				// fXlator_WriteSentence start from here.
 				fSourceConsumed = 0;
 				SetXlatorEvents();
-				fXlator.StartTranslation(srcText);
-				// Set only after the engine accepted the text. An exception before this leaves it
-				// false.
+				// Set before the engine starts, so a Done that comes before StartTranslation
+				// returns clears it. An exception leaves it false.
 				fTranslating = true;
+				fXlator.StartTranslation(srcText);
 				isStarted = true;
 			}
 			catch
