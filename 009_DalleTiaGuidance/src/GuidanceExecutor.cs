@@ -61,7 +61,10 @@ namespace DalleTia.Guidance {
 				// Removing before adding keeps exactly one handler on a reused viewer.
 				fScenarioViewer.FormClosed -= new FormClosedEventHandler(scenarioViewer_FormClosed);
 				fScenarioViewer.FormClosed += new FormClosedEventHandler(scenarioViewer_FormClosed);
-				fScenarioViewer.Show(fOwnerForm);
+				// A reused viewer is already shown; showing it again with an owner would throw.
+				if (!fScenarioViewer.Visible) {
+					fScenarioViewer.Show(fOwnerForm);
+				}
 				// Set after Show so the viewer opens where the picker was.
 				fScenarioViewer.Location = fScenarioSelector.Location;
 			}
@@ -90,6 +93,10 @@ namespace DalleTia.Guidance {
                 if (components != null) 
                 {
                     components.Dispose();
+                }
+                if (fScenarioSelector != null)
+                {
+                    fScenarioSelector.Dispose();
                 }
             }
             base.Dispose( disposing );

@@ -25,6 +25,10 @@ namespace DalleTia.Guidance {
 		}
 
 		private object fControl;
+		/// <summary>
+		/// The caption's own size, given back when the target can be followed again.
+		/// </summary>
+		private Size fIconSize;
 
 		private System.Windows.Forms.Label labelReturnGuidance;
 		private System.Windows.Forms.Label labelInputFinished;
@@ -46,6 +50,7 @@ namespace DalleTia.Guidance {
 			InitializeComponent();
 
 			fControl = obj;
+			fIconSize = this.Size;
 		}
 
 		#region イベント
@@ -110,8 +115,10 @@ namespace DalleTia.Guidance {
 				// gives y=162.
 				iconPoint.Y -= Properties.Resources.GuidanceIcon.Height + kIconGap;
 				this.Location = iconPoint;
+				this.Size = fIconSize;
 			} else {
-				// The location is kept, and only the size collapses.
+				// The location is kept, and only the size collapses until the target is followed
+				// again.
 				this.Size = new Size();
 			}
 		}

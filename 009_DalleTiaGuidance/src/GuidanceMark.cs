@@ -390,6 +390,8 @@ namespace DalleTia.Guidance {
 
 					e.Graphics.DrawRectangle(yellowPen, baseRect);
 					e.Graphics.DrawRectangle(redPen, baseRect);
+					yellowPen.Dispose();
+					redPen.Dispose();
 				}
 			}
 		}
