@@ -13,7 +13,7 @@ namespace DalleTia.TSLanguagePairMenu
         private ResourceManager m_resMgr = null;
 
         LVXHELPERLib.XlateHelperClass m_helper;
-        Array m_pairs;
+        Array m_pairs = new string[0];
 
         ToolStripDropDownButton m_pairButton;
         ToolStripItemCollection m_pairItems;
@@ -42,7 +42,7 @@ namespace DalleTia.TSLanguagePairMenu
         {
             set
             {
-                SetCurrentLanguagePair(value);
+                SetCurrentLanguagePair(value, false);
             }
             get
             {
@@ -124,8 +124,8 @@ namespace DalleTia.TSLanguagePairMenu
                     }
                 }
 
-                // If anything in the try block throws, m_pairs stays null and SetupPairMenu will
-                // fail on m_pairs.Length.
+                // If anything in the try block throws before this, m_pairs stays empty and the
+                // menu gets no pairs.
                 m_pairs = (Array)pairs;
                 fExJFullSpec = filterLanguagePair.IsExJFullSpec();
             }
@@ -200,8 +200,9 @@ namespace DalleTia.TSLanguagePairMenu
             }
 
 
-            // Runs last, so the check marks and button image match the finished item list.
-            SetCurrentLanguagePair(curPair);
+            // Runs last, so the check marks and button image match the finished item list. Forced,
+            // because the rebuilt list needs them even when curPair is the pair already stored.
+            SetCurrentLanguagePair(curPair, true);
         }
 
         int AddLangMenu(string pair)
@@ -539,7 +540,7 @@ namespace DalleTia.TSLanguagePairMenu
         {
             string s = GetClickedLanguagePair(sender);
 
-            SetCurrentLanguagePair(s);
+            SetCurrentLanguagePair(s, false);
 
             return m_curPair;
         }
@@ -564,17 +565,16 @@ namespace DalleTia.TSLanguagePairMenu
         }
 
 
-        void SetCurrentLanguagePair(string pair)
+        void SetCurrentLanguagePair(string pair, bool forceUpdate)
         {
-            // Setting the same pair again does nothing, which is why SetupPairMenu's own call has
-            // no effect when curPair equals the pair already stored.
-            if (pair != m_curPair)
+            // Setting the same pair again does nothing unless forced, as by SetupPairMenu.
+            if (pair != m_curPair || forceUpdate)
             {
                 m_curPair = pair;
 
                 // Before SetupPairMenu has filled the menu, only the value is stored; the menu,
                 // check marks, button image and tooltip are brought up to date on the next setup.
-                if (m_pairItems.Count > 0)
+                if (m_pairItems != null && m_pairItems.Count > 0)
                 {
                     // Same test as in SetupPairMenu, so the current and reverse slots are filled
                     // only when they were created.

@@ -25,6 +25,14 @@ namespace Libraries.Tests
 			Assert.Equal(new[] { false, true }, items.Select(i => i.Checked));
 			Assert.NotNull(button.Image);
 			Assert.Equal("日本語 → English", button.ToolTipText);
+
+			// A rebuilt menu checks the pair again, also when it was set before the first build.
+			menu.SetupPairMenu(button, delegate { }, false, "Japanese to English");
+			Assert.Equal(new[] { false, true }, button.DropDownItems.Cast<ToolStripMenuItem>().Select(i => i.Checked));
+			TSLanguagePairMenuClass early = new TSLanguagePairMenuClass(new XlateHelperClass());
+			early.CurrentLanguagePair = "English to Japanese";
+			early.SetupPairMenu(button, delegate { }, false, "English to Japanese");
+			Assert.Equal(new[] { true, false }, button.DropDownItems.Cast<ToolStripMenuItem>().Select(i => i.Checked));
 		}
 
 		[Fact]
