@@ -263,6 +263,7 @@ namespace DalleTia.Interfaces
             // "C:\Readiris\readiris.exe". A missing or non-string value leaves the result empty or
             // null.
             path = key.GetValue(c_strEntPath, string.Empty) as string;
+            key.Close();
             if (!string.IsNullOrEmpty(path))
             {
                 if (!path.EndsWith("\\"))
@@ -289,6 +290,7 @@ namespace DalleTia.Interfaces
             if ((key = Registry.LocalMachine.OpenSubKey(ProductInfoKey)) != null)
             {
                 path = key.GetValue(installFolderPath, string.Empty) as string;
+                key.Close();
                 if (!string.IsNullOrEmpty(path))
                 {
                     if (!path.EndsWith("\\"))
@@ -370,8 +372,9 @@ namespace DalleTia.Interfaces
             {
                 // The desk bar holds this named mutex while it is loaded. If OpenExisting
                 // succeeds, the bar is treated as shown. Any exception, including a missing mutex,
-                // is treated as hidden.
-                Mutex.OpenExisting(MUTEX_DESKBAR);
+                // is treated as hidden. The handle is closed at once, so it does not keep the
+                // mutex alive after the bar lets it go.
+                Mutex.OpenExisting(MUTEX_DESKBAR).Close();
                 flag = true;
             }
             catch 
