@@ -250,8 +250,8 @@ namespace AddinCommonLibrary
 
 								if (touchSentence != null && touchSentence != string.Empty)
 								{
-									// The same sentence is sent again only when the engine pair or
-									// the style has changed since it was last sent.
+									// The sentence is the result even when it is the one last
+									// seen, so the fallback below does not replace it.
 									if (touchSentence != m_lastTouchSentence ||
 										m_lastTouchLangPair != fEnginePair ||
 										m_lastTouchTranStyle != fEngineStyle)
@@ -259,9 +259,9 @@ namespace AddinCommonLibrary
 										m_lastTouchSentence = touchSentence;
 										m_lastTouchLangPair = fEnginePair;
 										m_lastTouchTranStyle = fEngineStyle;
-										str = touchSentence;
-										success = true;
 									}
+									str = touchSentence;
+									success = true;
 								}
 							}
 							break;
@@ -1364,6 +1364,7 @@ namespace AddinCommonLibrary
 				Microsoft.Win32.RegistryKey
 					reg = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(fHelpInfoKey);
 				strPath = (string)reg.GetValue(fHelpInfoName);
+				reg.Close();
 				// 起動するファイルを作成
 				strFile = strPath + "\\AddinFiles" + file;
 				Help.ShowHelp(null, strFile, contents);
