@@ -152,9 +152,10 @@ namespace DalleTia.StringUtils
 			while (true)
 			{
 				// The base name is trimmed so that name, suffix and extension fit within len. For
-				// example, with len 10, ".txt" and "~0", the base is cut to 4 characters.
+				// example, with len 10, ".txt" and "~0", the base is cut to 4 characters. When
+				// suffix and extension alone pass len, the base is cut to nothing.
 				if (len > 0 && (fileOK.Length + sufix.Length + extOK.Length > len))
-					fileOK = fileOK.Substring(0, len - (sufix.Length + extOK.Length));
+					fileOK = fileOK.Substring(0, Math.Max(0, len - (sufix.Length + extOK.Length)));
 				string fullN = path + fileOK + sufix + extOK;
 				if (isFolder ? Directory.Exists(fullN) : File.Exists(fullN))
 				{
