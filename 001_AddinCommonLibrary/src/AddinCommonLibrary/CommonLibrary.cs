@@ -251,15 +251,11 @@ namespace AddinCommonLibrary
 								if (touchSentence != null && touchSentence != string.Empty)
 								{
 									// The sentence is the result even when it is the one last
-									// seen, so the fallback below does not replace it.
-									if (touchSentence != m_lastTouchSentence ||
-										m_lastTouchLangPair != fEnginePair ||
-										m_lastTouchTranStyle != fEngineStyle)
-									{
-										m_lastTouchSentence = touchSentence;
-										m_lastTouchLangPair = fEnginePair;
-										m_lastTouchTranStyle = fEngineStyle;
-									}
+									// seen, so the fallback below does not replace it; pastSTR
+									// keeps it from being sent twice.
+									m_lastTouchSentence = touchSentence;
+									m_lastTouchLangPair = fEnginePair;
+									m_lastTouchTranStyle = fEngineStyle;
 									str = touchSentence;
 									success = true;
 								}
