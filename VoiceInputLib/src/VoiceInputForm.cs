@@ -95,18 +95,18 @@ namespace VoiceInputLib
             toolMenuStyleManager.Text = MENU_STYLEMANAGER;
             if (System.Speech.Recognition.SpeechRecognitionEngine.InstalledRecognizers().Count > 0)
             {
-                string temp, temp2;
+                string cultureName, languageName;
                 foreach (System.Speech.Recognition.RecognizerInfo ri in System.Speech.Recognition.SpeechRecognitionEngine.InstalledRecognizers())
                 {
-                    temp = ri.Culture.EnglishName;
+                    cultureName = ri.Culture.EnglishName;
                     // Drops the region part of the culture name, e.g. "Japanese (Japan)" becomes
                     // "Japanese", so keys match the source language word taken from a pair.
-                    temp2 = temp.Substring(0, temp.IndexOf("(")).Trim();
+                    languageName = cultureName.Substring(0, cultureName.IndexOf("(")).Trim();
                     // Only the first recognizer found for a language is kept; for example, a
                     // second English region is ignored.
-                    if (!fRecInfo.ContainsKey(temp2))
+                    if (!fRecInfo.ContainsKey(languageName))
                     {
-                        fRecInfo.Add(temp2, ri);
+                        fRecInfo.Add(languageName, ri);
                     }
                 }
             }
@@ -231,14 +231,14 @@ namespace VoiceInputLib
         {
             if (e.Result == null)
                 return;
-            string str = e.Result.Text;
+            string text = e.Result.Text;
             // Japanese results have ASCII punctuation replaced, e.g. "はい,そう." becomes "はい、そう。".
             if (fSourceLanguage == "Japanese")
             {
-                str = str.Replace(",", "、").Replace(".", "。");
+                text = text.Replace(",", "、").Replace(".", "。");
             }
             // Results are appended with no separator between them.
-            Source.Text += str;
+            Source.Text += text;
         }
         /// <summary>
         /// 音声認識できなかった時
@@ -251,10 +251,10 @@ namespace VoiceInputLib
         /// <summary>
         /// 説明文書き込み
         /// </summary>
-        /// <param name="str"></param>
-        private void SetStateText(string str)
+        /// <param name="text"></param>
+        private void SetStateText(string text)
         {
-            this.State.Text = str;
+            this.State.Text = text;
         }
 
         /// <summary>
@@ -475,8 +475,8 @@ namespace VoiceInputLib
         {
             for (int i = 0; i < m_styles.Length; i++)
             {
-                string t = (string)m_styles.GetValue(i);
-                if (t == style)
+                string styleName = (string)m_styles.GetValue(i);
+                if (styleName == style)
                 {
                     return (string)m_uiStyles.GetValue(i);
                 }
@@ -518,9 +518,9 @@ namespace VoiceInputLib
                 // A missing key or value causes an exception, which is caught and turned into
                 // false.
                 RegistryKey regKey = Registry.LocalMachine.OpenSubKey(fHelpInfoKey);
-                object obj = regKey.GetValue(fHelpInfoName);
+                object installFolder = regKey.GetValue(fHelpInfoName);
                 regKey.Close();
-                string folderPath = (string)obj;
+                string folderPath = (string)installFolder;
 
                 // For an install folder "D:\App" this gives
                 // "D:\App\DotNetModules\K19Interpreter.chm".
