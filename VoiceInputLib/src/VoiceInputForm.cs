@@ -207,15 +207,13 @@ namespace VoiceInputLib
                 engine.SetInputToDefaultAudioDevice();
                 engine.SpeechRecognized += new EventHandler<SpeechRecognizedEventArgs>(engine_SpeechRecognized);
                 engine.SpeechRecognitionRejected += new EventHandler<SpeechRecognitionRejectedEventArgs>(engine_SpeechRecognitionRejected);
-                System.Drawing.Bitmap im = new System.Drawing.Bitmap(Properties.Resources.microphone);
-                this.Mic.Image = im;
+                this.Mic.Image = new System.Drawing.Bitmap(Properties.Resources.microphone);
                 this.Mic.Enabled = true;
                 return true;
             }
             catch (Exception ex)
             {
-                System.Drawing.Bitmap im = new System.Drawing.Bitmap(Properties.Resources.microphone_no);
-                this.Mic.Image = im;
+                this.Mic.Image = new System.Drawing.Bitmap(Properties.Resources.microphone_no);
                 this.Mic.Enabled = false;
                 SetStateText(VoiceInputForm.lvxMSG2);
                 ShowMessage("", VoiceInputForm.lvxMSG2);
@@ -309,8 +307,7 @@ namespace VoiceInputLib
                     this.m_styles = (System.Array)styles;
                     // m_uiStyles is read by the same index as m_styles in GetUIStyle and
                     // SetupStyleMenu, so both must have the same order and length.
-                    object uiStyles = fXlateHelper.GetUIPrefsNames2(fCurrentLanguagePair, styles);
-                    this.m_uiStyles = (System.Array)uiStyles;
+                    this.m_uiStyles = (System.Array)fXlateHelper.GetUIPrefsNames2(fCurrentLanguagePair, styles);
                 }
                 else
                 {
@@ -349,8 +346,7 @@ namespace VoiceInputLib
                 //英語は音声認識で使用できる言語の一覧にありません。
                 SetStateText(fUISourceLanguage + lvxMSG5);
 
-                System.Drawing.Bitmap im = new System.Drawing.Bitmap(Properties.Resources.microphone_no);
-                this.Mic.Image = im;
+                this.Mic.Image = new System.Drawing.Bitmap(Properties.Resources.microphone_no);
                 this.Mic.Enabled = false;
                 VoiceInputEnable = false;
             }
@@ -504,8 +500,7 @@ namespace VoiceInputLib
         {
             using (MessageForm messageform = new MessageForm(message))
             {
-                DialogResult dr = messageform.ShowDialog();
-                if (dr == System.Windows.Forms.DialogResult.OK)
+                if (messageform.ShowDialog() == System.Windows.Forms.DialogResult.OK)
                 {
                     LaunchHtmlHelp(url);
                 }
