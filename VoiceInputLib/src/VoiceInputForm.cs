@@ -519,7 +519,7 @@ namespace VoiceInputLib
 
                 // For an install folder "D:\App" this gives
                 // "D:\App\DotNetModules\K19Interpreter.chm".
-                string fileFullPath = folderPath + @"\DotNetModules\K19Interpreter.chm";
+                string fileFullPath = folderPath + @"\DotNetModules\" + fHelpFileName;
                 Help.ShowHelp(null, fileFullPath, "");
             }
             catch
