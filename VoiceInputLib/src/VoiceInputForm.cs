@@ -261,9 +261,9 @@ namespace VoiceInputLib
         private void SetupPairMenu()
         {
             System.Collections.ArrayList list = new ArrayList();
-            foreach (string tempPair in fLanguagePairMenu.Pairs)
+            foreach (string pair in fLanguagePairMenu.Pairs)
             {
-                list.Add(tempPair);
+                list.Add(pair);
             }
             fLanguagePairMenu.Pairs = list.ToArray();
 
