@@ -145,7 +145,7 @@ namespace DalleTia.Guidance {
 		}
 		
 		/// <summary>
-		/// GuidanceGraphics で書かれていた枠を消す
+		/// DrawGraphics で書かれていた枠を消す
 		/// </summary>
 		public void ClearGraphics() {
 			if (fControl != null) {
@@ -360,13 +360,13 @@ namespace DalleTia.Guidance {
 			return new Rectangle();
 		}
 
-		private void GuidanceGraphics_VisibleChanged(object sender, EventArgs e) {
+		private void GuidanceMark_VisibleChanged(object sender, EventArgs e) {
 			if (this.Visible) {
 				LayoutForm(fControl);
 			}
 		}
 
-		private void GuidanceGraphics_Paint(object sender, PaintEventArgs e) {
+		private void GuidanceMark_Paint(object sender, PaintEventArgs e) {
 			if (!this.Size.IsEmpty) {
 				// Everything not stroked afterwards shows the key color and is see-through.
 				e.Graphics.Clear(this.TransparencyKey);
@@ -414,7 +414,7 @@ namespace DalleTia.Guidance {
 			this.timerRedraw.Interval = 500;
 			this.timerRedraw.Tick += new System.EventHandler(this.timerRedraw_Tick);
 			// 
-			// GuidanceGraphics
+			// GuidanceMark
 			// 
 			this.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None;
 			this.BackColor = System.Drawing.Color.Magenta;
@@ -428,8 +428,8 @@ namespace DalleTia.Guidance {
 			this.SizeGripStyle = System.Windows.Forms.SizeGripStyle.Hide;
 			this.TopMost = true;
 			this.TransparencyKey = System.Drawing.Color.Magenta;
-			this.Paint += new System.Windows.Forms.PaintEventHandler(this.GuidanceGraphics_Paint);
-			this.VisibleChanged += new System.EventHandler(this.GuidanceGraphics_VisibleChanged);
+			this.Paint += new System.Windows.Forms.PaintEventHandler(this.GuidanceMark_Paint);
+			this.VisibleChanged += new System.EventHandler(this.GuidanceMark_VisibleChanged);
 			this.ResumeLayout(false);
 
 		}
