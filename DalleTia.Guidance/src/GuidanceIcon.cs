@@ -80,7 +80,7 @@ namespace DalleTia.Guidance {
 		private void OwnerForm_PropertyChanged(object sender, EventArgs e) {
 			// The caption follows the target only while the owner is the active form; otherwise it
 			// collapses.
-			LayoutForm(Form.ActiveForm != null && Form.ActiveForm.Equals((Form)Owner) ? fControl : null);
+			LayoutForm(Form.ActiveForm != null && Form.ActiveForm.Equals(Owner) ? fControl : null);
 		}
 
 		/// <summary>

@@ -285,7 +285,7 @@ namespace DalleTia.Guidance {
 			timerRedraw.Start();
 			// The frame stays over the target only when the sender is the active form; otherwise
 			// it collapses.
-			LayoutForm(((sender as Form) != null && Form.ActiveForm != null && Form.ActiveForm.Equals((Form)sender)) ? fControl : null);
+			LayoutForm(((sender as Form) != null && Form.ActiveForm != null && Form.ActiveForm.Equals(sender)) ? fControl : null);
 		}
 
 		private void OwnerForm_Deactivate(object sender, EventArgs e) {
@@ -294,7 +294,7 @@ namespace DalleTia.Guidance {
 			// stopped timer cannot toggle it back until Activated.
 			this.ForeColor = TransparencyKey;
 			this.Invalidate();
-			LayoutForm(((sender as Form) != null && Form.ActiveForm != null && Form.ActiveForm.Equals((Form)sender)) ? fControl : null);
+			LayoutForm(((sender as Form) != null && Form.ActiveForm != null && Form.ActiveForm.Equals(sender)) ? fControl : null);
 		}
 
 		private void LayoutForm(object obj) {
@@ -384,7 +384,7 @@ namespace DalleTia.Guidance {
 					Rectangle baseRect = new Rectangle(new Point(), this.Size);
 					// The pen is centered on the line. With width 3, the rectangle starts at (1,1)
 					// and shrinks by 3, keeping the stroke inside the window.
-					baseRect.Location = new Point((int)(fPenWidth / 2), (int)(fPenWidth / 2));
+					baseRect.Location = new Point(fPenWidth / 2, fPenWidth / 2);
 					baseRect.Width -= fPenWidth;
 					baseRect.Height -= fPenWidth;
 
