@@ -8,7 +8,7 @@ namespace Guidance.Tests
 {
     public class AboutDlgFormTests
     {
-        // J19: the about box shows the given assembly's product name and version.
+        // The about box shows the given assembly's product name and version.
         [Fact]
         public void ShowsProductNameAndVersion()
         {

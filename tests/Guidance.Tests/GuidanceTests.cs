@@ -9,7 +9,7 @@ namespace Guidance.Tests
 {
     public class GuidanceTests
     {
-        // J18: the viewer walks a scenario over a real owner form.
+        // The viewer walks a scenario over a real owner form.
         [Fact]
         public void ViewerMarksEachSceneAndAdvances()
         {
@@ -69,7 +69,7 @@ namespace Guidance.Tests
             }
         }
 
-        // J18: the mark and label of the current scene go away when the viewer is closed mid-scenario.
+        // The mark and label of the current scene go away when the viewer is closed mid-scenario.
         [Fact]
         public void ClosingViewerMidScenarioClearsMarkAndLabel()
         {
