@@ -57,7 +57,7 @@ namespace Panel.DictionaryBrowserLight
             this.toolStripSeparator3 = new System.Windows.Forms.ToolStripSeparator();
             this.btHelp = new System.Windows.Forms.ToolStripDropDownButton();
             this.miHelp = new System.Windows.Forms.ToolStripMenuItem();
-            this.miAbount = new System.Windows.Forms.ToolStripMenuItem();
+            this.miAbout = new System.Windows.Forms.ToolStripMenuItem();
             this.btNavi = new System.Windows.Forms.ToolStripButton();
             this.bindingSourceLookupData = new System.Windows.Forms.BindingSource(this.components);
             this.guidanceExecutor = new DalleTia.Guidance.GuidanceExecutor(this.components);
@@ -420,7 +420,7 @@ namespace Panel.DictionaryBrowserLight
             this.btHelp.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image;
             this.btHelp.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] {
             this.miHelp,
-            this.miAbount});
+            this.miAbout});
             this.btHelp.Image = ((System.Drawing.Image)(resources.GetObject("btHelp.Image")));
             this.btHelp.ImageTransparentColor = System.Drawing.Color.Magenta;
             this.btHelp.Name = "btHelp";
@@ -438,12 +438,12 @@ namespace Panel.DictionaryBrowserLight
             this.miHelp.Text = "ヘルプ(&H)...";
             this.miHelp.Click += new System.EventHandler(this.miHelp_Click);
             // 
-            // miAbount
+            // miAbout
             // 
-            this.miAbount.Name = "miAbount";
-            this.miAbount.Size = new System.Drawing.Size(190, 22);
-            this.miAbount.Text = "バージョン情報(&A)...";
-            this.miAbount.Click += new System.EventHandler(this.miAbount_Click);
+            this.miAbout.Name = "miAbout";
+            this.miAbout.Size = new System.Drawing.Size(190, 22);
+            this.miAbout.Text = "バージョン情報(&A)...";
+            this.miAbout.Click += new System.EventHandler(this.miAbout_Click);
             // 
             // btNavi
             // 
@@ -537,7 +537,7 @@ namespace Panel.DictionaryBrowserLight
         private System.Windows.Forms.ToolStripStatusLabel lblNotFound;
         private System.Windows.Forms.ToolStripDropDownButton btHelp;
         private System.Windows.Forms.ToolStripMenuItem miHelp;
-        private System.Windows.Forms.ToolStripMenuItem miAbount;
+        private System.Windows.Forms.ToolStripMenuItem miAbout;
         private DalleTia.Guidance.GuidanceExecutor guidanceExecutor;
         private System.Windows.Forms.ToolStripDropDownButton btMenuCharacterSize;
         private System.Windows.Forms.ToolStripMenuItem btFontSettingLarge;

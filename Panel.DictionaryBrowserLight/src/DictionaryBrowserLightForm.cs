@@ -1051,7 +1051,7 @@ namespace Panel.DictionaryBrowserLight
 		/// </summary>
 		/// <param name="sender"></param>
 		/// <param name="e"></param>
-        private void miAbount_Click(object sender, EventArgs e)
+        private void miAbout_Click(object sender, EventArgs e)
         {
             AboutDlgForm f = new AboutDlgForm("KoryaV14", null, System.Reflection.Assembly.GetExecutingAssembly());
             f.ShowDialog(this);
