@@ -227,20 +227,20 @@ namespace Panel.DictionaryBrowserLight
             // When the filter returns languages, this overrides the pair loaded from settings.
             // Leading "Japanese" entries are skipped, so the pair becomes e.g. "English to
             // Japanese".
-            Array ar = (Array)m_filterLPairClass.GetFilteringLanguages();
-            if (ar != null)
+            Array languages = (Array)m_filterLPairClass.GetFilteringLanguages();
+            if (languages != null)
             {
                 // 現在表示されているメニューのコード
-                string strCode = (string)ar.GetValue(0);
+                string strCode = (string)languages.GetValue(0);
 
                 // 日本語基礎単語登録がOFFのときの例外処理
                 int i = 1;
                 while (strCode == "Japanese")
                 {
                     // 表示している英和辞書のメニューが存在するかを判定
-                    if (ar.Length > i)
+                    if (languages.Length > i)
                     {
-                        strCode = (string)ar.GetValue(i);
+                        strCode = (string)languages.GetValue(i);
                         i++;
                     }
                     else
@@ -418,10 +418,10 @@ namespace Panel.DictionaryBrowserLight
                 fLanguagePairMenu.CurrentLanguagePair = pair;
 
                 // 翻訳方向を変更したときは翻訳スタイルをリロード
-                object dbgValue = fXlateHelper.GetPrefsNames(fCurrentLanguagePair);
+                object prefsNames = fXlateHelper.GetPrefsNames(fCurrentLanguagePair);
                 // m_styles holds internal style names. m_uiStyles, derived from it, holds the
                 // display names at the same indexes.
-                m_styles = (Array)dbgValue;
+                m_styles = (Array)prefsNames;
 
                 ArrayList list = new ArrayList(m_styles.Length);
                 list.AddRange(m_styles);
@@ -430,8 +430,8 @@ namespace Panel.DictionaryBrowserLight
                     fCurrentStyleName = "";         // リロードのためにブランクをわざと入れる
                 }
 
-                dbgValue = fXlateHelper.GetUIPrefsNames2(fCurrentLanguagePair, dbgValue);
-                m_uiStyles = (Array)dbgValue;
+                prefsNames = fXlateHelper.GetUIPrefsNames2(fCurrentLanguagePair, prefsNames);
+                m_uiStyles = (Array)prefsNames;
 
                 // Both arrays must be loaded before the menu is rebuilt from them.
                 SetupStyleMenu(fCurrentLanguagePair);
@@ -534,8 +534,8 @@ namespace Panel.DictionaryBrowserLight
         {
             for (int i = 0; i < m_styles.Length; i++)
             {
-                string dbg_style = (string)m_styles.GetValue(i);
-                if (dbg_style == style)
+                string styleName = (string)m_styles.GetValue(i);
+                if (styleName == style)
                 {
                     return (string)m_uiStyles.GetValue(i);
                 }
