@@ -209,7 +209,7 @@ namespace Panel.DictionaryBrowserLight
             // The language pair menu and module info are built on fXlateHelper, so it must exist
             // before them.
             COMServer = new CSSimpleObject();
-            fCOMServer = (ICSSimpleObject)COMServer;
+            fCOMServer = COMServer;
             fCOMServer.HelloWorld();
             fCOMServer.InitializeLookupHelper();
             fXlateHelper = new XlateHelperClass();
