@@ -18,7 +18,7 @@ namespace DictionaryViewer.Tests
         const string kProgId = "K19DictionaryBrowserLight.Application";
         const string kEJ = "English to Japanese";
 
-        // J17: a launch by the ProgID opens the window and looks the command's word up.
+        // A launch by the ProgID opens the window and looks the command's word up.
         [Fact]
         public void LaunchLooksUpWordIntoHistoryAndCombo()
         {
@@ -39,7 +39,7 @@ namespace DictionaryViewer.Tests
             }
         }
 
-        // J17: a word the dictionary does not hold shows the label and adds nothing.
+        // A word the dictionary does not hold shows the label and adds nothing.
         [Fact]
         public void WordNotHeldShowsNotFoundAndAddsNothing()
         {
@@ -56,7 +56,7 @@ namespace DictionaryViewer.Tests
             }
         }
 
-        // J17: an empty query fails without the label.
+        // An empty query fails without the label.
         [Fact]
         public void EmptyQueryShowsNoLabel()
         {
@@ -73,7 +73,7 @@ namespace DictionaryViewer.Tests
             }
         }
 
-        // J17: back and forward walk the history; a lookup from the middle drops what followed.
+        // Back and forward walk the history; a lookup from the middle drops what followed.
         [Fact]
         public void BackAndForwardFollowHistory()
         {
@@ -110,7 +110,7 @@ namespace DictionaryViewer.Tests
             }
         }
 
-        // J17: English/Japanese keeps the chosen dictionary; another pair forces the translation dictionary.
+        // English/Japanese keeps the chosen dictionary; another pair forces the translation dictionary.
         [Fact]
         public void OtherPairForcesTranslationDictionary()
         {
@@ -140,7 +140,7 @@ namespace DictionaryViewer.Tests
             }
         }
 
-        // J17: the lookup mode and the window's place and size are there at the next start.
+        // The lookup mode and the window's place and size are there at the next start.
         [Fact]
         public void LookupModeAndWindowKeptForNextStart()
         {
@@ -174,7 +174,7 @@ namespace DictionaryViewer.Tests
             Assert.Equal(LOOKUPMODETYPE.LOOKUP_KENKYUSHA, DictionaryBrowserLightHelper.LookupType);
         }
 
-        // J17: the Kenkyusha and quick dictionaries are offered only when installed.
+        // The Kenkyusha and quick dictionaries are offered only when installed.
         [Fact]
         public void DictionaryMenusShowOnlyWhenInstalled()
         {
@@ -226,7 +226,7 @@ namespace DictionaryViewer.Tests
             }
         }
 
-        // J17: text dropped on the window is taken and looked up.
+        // Text dropped on the window is taken and looked up.
         [Fact]
         public void DroppedTextIsLookedUp()
         {
