@@ -82,25 +82,25 @@ namespace DalleTia.StringUtils
 		#region 変換つかわない場合。
 		public static string HanToZen(string hanString)
 		{
-			string s1 = null;
+			string zenString = null;
 
 			/// hankaku "\" --> zenkaku "￥"
 			/// hankaku "\" --> zenkaku "＼" NG...
-			s1 = Microsoft.VisualBasic.Strings.StrConv(hanString, VbStrConv.Wide, 17);            //Konvertierung
+			zenString = Microsoft.VisualBasic.Strings.StrConv(hanString, VbStrConv.Wide, 17);            //Konvertierung
 			// The special case applies only when the whole string is a single backslash.
-			if (s1 == @"\")
-				s1 = @"￥"; ;
+			if (zenString == @"\")
+				zenString = @"￥"; ;
 
-			return s1;
+			return zenString;
 		}
 		public static string ZenToHan(string zenString)
 		{
-			string s1 = null;
+			string hanString = null;
 
 			///  zenkaku "，" --> hankaku ","
-			s1 = Microsoft.VisualBasic.Strings.StrConv(zenString, VbStrConv.Narrow, 17);
+			hanString = Microsoft.VisualBasic.Strings.StrConv(zenString, VbStrConv.Narrow, 17);
 
-			return s1;
+			return hanString;
 		}
 
 		#endregion
