@@ -89,7 +89,7 @@ namespace DalleTia.StringUtils
 			zenString = Microsoft.VisualBasic.Strings.StrConv(hanString, VbStrConv.Wide, 17);            //Konvertierung
 			// The special case applies only when the whole string is a single backslash.
 			if (zenString == @"\")
-				zenString = @"￥"; ;
+				zenString = @"￥";
 
 			return zenString;
 		}
