@@ -95,12 +95,8 @@ namespace DalleTia.StringUtils
 		}
 		public static string ZenToHan(string zenString)
 		{
-			string hanString = null;
-
 			///  zenkaku "，" --> hankaku ","
-			hanString = Microsoft.VisualBasic.Strings.StrConv(zenString, VbStrConv.Narrow, 17);
-
-			return hanString;
+			return Microsoft.VisualBasic.Strings.StrConv(zenString, VbStrConv.Narrow, 17);
 		}
 
 		#endregion
