@@ -426,17 +426,17 @@ namespace DalleTia.TSLanguagePairMenu
         /// </summary>
         void AddCurRevLanguagePair()
         {
-            ToolStripMenuItem item1 = new ToolStripMenuItem();
-            item1.Text = string.Empty;
-            m_pairItems.Insert(0, item1);
+            ToolStripMenuItem currentItem = new ToolStripMenuItem();
+            currentItem.Text = string.Empty;
+            m_pairItems.Insert(0, currentItem);
 
 
-            ToolStripMenuItem item2 = new ToolStripMenuItem();
+            ToolStripMenuItem reverseItem = new ToolStripMenuItem();
             // Two blank placeholder items go at indices 0 and 1 above a separator at 2;
             // SetCurRevLanguagePair casts items 0 and 1 to ToolStripMenuItem, so this layout must
             // be kept after the cascade menus are built.
-            item2.Text = string.Empty;
-            m_pairItems.Insert(1, item2);
+            reverseItem.Text = string.Empty;
+            m_pairItems.Insert(1, reverseItem);
 
 
             ToolStripSeparator separator = new ToolStripSeparator();
@@ -491,56 +491,56 @@ namespace DalleTia.TSLanguagePairMenu
 
         string GetLanguagePairInitial(string pair)
         {
-            string out1 = "";
+            string initials = "";
             string[] langs = SplitLanguagePair(pair);
 
             if (langs.Length >= 2)
             {
-                out1 += GetLanguageInitial(langs[0]);
-                out1 += GetLanguageInitial(langs[1]);
+                initials += GetLanguageInitial(langs[0]);
+                initials += GetLanguageInitial(langs[1]);
             }
 
-            return out1;
+            return initials;
         }
 
         string GetLanguageInitial(string lang)
         {
-            string out1 = "";
+            string initial = "";
             switch (lang)
             {
                 case "ChineseS":
-                    out1 = "Cs";
+                    initial = "Cs";
                     break;
                 case "ChineseT":
-                    out1 = "Ct";
+                    initial = "Ct";
                     break;
 
                 default:
                     // This assumes a non-empty language name; an empty one throws
                     // IndexOutOfRangeException.
-                    out1 += lang[0];
+                    initial += lang[0];
                     break;
             }
 
-            return out1;
+            return initial;
 
         }
 
         public string[] SplitLanguagePair(string pair)
         {
             string[] words;
-            string[] word = new String[] { c_languagePairSeparator };
+            string[] separators = new String[] { c_languagePairSeparator };
             // With StringSplitOptions.None, a string without " to " gives one element, so callers
             // check Length before reading index 1.
-            words = pair.Split(word, StringSplitOptions.None);
+            words = pair.Split(separators, StringSplitOptions.None);
             return words;
         }
 
         public string ClickedLanguagePair(object sender)
         {
-            string s = GetClickedLanguagePair(sender);
+            string pair = GetClickedLanguagePair(sender);
 
-            SetCurrentLanguagePair(s, false);
+            SetCurrentLanguagePair(pair, false);
 
             return m_curPair;
         }
@@ -612,10 +612,10 @@ namespace DalleTia.TSLanguagePairMenu
             }
             else
             {
-                string[] pairs = SplitLanguagePair(m_curPair);
+                string[] langs = SplitLanguagePair(m_curPair);
 
                 // A pair without the separator checks nothing, and every item is left cleared.
-                if (pairs.Length < 2)
+                if (langs.Length < 2)
                 {
                     return;
                 }
@@ -629,14 +629,14 @@ namespace DalleTia.TSLanguagePairMenu
                         string tag = (string)(langItem.Tag);
                         
                         // In flat mode the whole tag matches. In cascade mode the source item
-                        // matches pairs[0] and its target subitem matches pairs[1]. The current
+                        // matches langs[0] and its target subitem matches langs[1]. The current
                         // and reverse slots at the top hold full pairs, so the current slot is
                         // checked as well.
                         if (tag == m_curPair)
                         {
                             langItem.Checked = true;
                         }
-                        else if (tag == pairs[0])
+                        else if (tag == langs[0])
                         {
                             langItem.Checked = true;
 
@@ -648,7 +648,7 @@ namespace DalleTia.TSLanguagePairMenu
 
                                     string subTag = (string)(subLangItem.Tag);
 
-                                    if (subTag == pairs[1])
+                                    if (subTag == langs[1])
                                     {
                                         subLangItem.Checked = true;
                                         break;
