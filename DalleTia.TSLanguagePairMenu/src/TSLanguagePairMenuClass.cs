@@ -143,7 +143,7 @@ namespace DalleTia.TSLanguagePairMenu
 
         public void SetupPairMenu(ToolStripDropDownButton bt, EventHandler eh, bool shortcut, string curPair, int cascadeCount)
         {
-            SetupPairMenu(bt, eh, shortcut, curPair, cascadeCount, false, (string)null); 
+            SetupPairMenu(bt, eh, shortcut, curPair, cascadeCount, false, null); 
         }
 
         public void SetupPairMenu(ToolStripDropDownButton bt, EventHandler eh, bool shortcut, string curPair, int cascadeCount, bool addNoTrans, string noTransCommandName)
