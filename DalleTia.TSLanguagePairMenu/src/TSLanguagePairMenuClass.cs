@@ -528,12 +528,10 @@ namespace DalleTia.TSLanguagePairMenu
 
         public string[] SplitLanguagePair(string pair)
         {
-            string[] words;
             string[] separators = new String[] { c_languagePairSeparator };
             // With StringSplitOptions.None, a string without " to " gives one element, so callers
             // check Length before reading index 1.
-            words = pair.Split(separators, StringSplitOptions.None);
-            return words;
+            return pair.Split(separators, StringSplitOptions.None);
         }
 
         public string ClickedLanguagePair(object sender)
