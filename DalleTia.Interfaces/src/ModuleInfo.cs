@@ -367,7 +367,7 @@ namespace DalleTia.Interfaces
         #region DeskBar
         public bool ShowDeskBar()
         {
-            bool flag;
+            bool deskBarShown;
             try
             {
                 // The desk bar holds this named mutex while it is loaded. If OpenExisting
@@ -375,23 +375,23 @@ namespace DalleTia.Interfaces
                 // is treated as hidden. The handle is closed at once, so it does not keep the
                 // mutex alive after the bar lets it go.
                 Mutex.OpenExisting(MUTEX_DESKBAR).Close();
-                flag = true;
+                deskBarShown = true;
             }
             catch 
             {
-                flag = false;
+                deskBarShown = false;
             }
             // When the bar is shown, the unloader object is loaded in-process, and otherwise the
             // loader is. So each call flips the state. The returned value is the new visibility:
             // true means it was just loaded.
-            Type type = flag ? 
+            Type type = deskBarShown ? 
                 ProgIdLookup.Find(kProgID_DesktopBand_BandObjectUnloader) : 
                 ProgIdLookup.Find(kProgID_DesktopBand_BandObjectLoader);
             // SHLoadInProc is declared with PreserveSig false, so a failing HRESULT surfaces as an
             // exception to the caller. A null type from an unregistered ProgID throws here too,
             // because this method has no catch.
             SHLoadInProc(type.GUID);
-            return !flag;
+            return !deskBarShown;
         }
 
         #endregion
