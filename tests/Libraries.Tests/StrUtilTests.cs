@@ -6,7 +6,7 @@ using Xunit;
 
 namespace Libraries.Tests
 {
-	/// <summary>J22: the string helpers. CleaningFName calls a Windows DLL and does not run here.</summary>
+	/// <summary>The string helpers. CleaningFName calls a Windows DLL and does not run here.</summary>
 	public class StrUtilTests
 	{
 		[Fact]
