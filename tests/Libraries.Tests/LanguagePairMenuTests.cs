@@ -7,7 +7,7 @@ using Xunit;
 
 namespace Libraries.Tests
 {
-	/// <summary>J21: the language-pair menu, flat for two pairs and cascading for more.</summary>
+	/// <summary>The language-pair menu, flat for two pairs and cascading for more.</summary>
 	public class LanguagePairMenuTests
 	{
 		string fClicked;
