@@ -8,7 +8,7 @@ using Xunit;
 
 namespace Libraries.Tests
 {
-	/// <summary>J23: launching suite programs through the engine, installation checks, lookup mode.</summary>
+	/// <summary>Launching suite programs through the engine, installation checks, lookup mode.</summary>
 	public class LauncherTests
 	{
 		readonly ModuleInfo fModuleInfo = new ModuleInfo(new XlateHelperClass());
