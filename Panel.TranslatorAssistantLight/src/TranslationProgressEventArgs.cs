@@ -10,7 +10,7 @@ namespace Panel.TranslatorAssistantLight
 		public TranslationProgressEventArgs(bool done, int consumedInput)
 		{
 			fDone = done;
-			fComsumedInput = consumedInput;
+			fConsumedInput = consumedInput;
 		}
 
 		public bool Done
@@ -21,11 +21,11 @@ namespace Panel.TranslatorAssistantLight
 
 		public int ConsumedInput
 		{
-			get { return fComsumedInput; }
-			set { fComsumedInput = value; }
+			get { return fConsumedInput; }
+			set { fConsumedInput = value; }
 		}
 
-		private int fComsumedInput;
+		private int fConsumedInput;
 		private bool fDone;
 	}
 }
