@@ -108,16 +108,16 @@ namespace Panel.TranslatorAssistantLight
 
 				// Turn the parameters into a SentenceInfo object and store it in our Sentences collection
 				SentenceInfo si = new SentenceInfo(fSourceText.Substring(fSourceConsumed, inputTextConsumed), outputText);
-				List<SharedWordEntry_X> sharedWordEntrySArray = new List<SharedWordEntry_X>();
+				List<SharedWordEntry_X> sharedWordEntryArray = new List<SharedWordEntry_X>();
 				List<Word_X> srcWordsArray = new List<Word_X>();
 				List<Word_X> trgWordsArray = new List<Word_X>();
 
-				convertOLEFormat(sharedWordEntrySArray, sharedWordEntryArray_DictID, sharedWordEntryArray_DictWordLen);
+				convertOLEFormat(sharedWordEntryArray, sharedWordEntryArray_DictID, sharedWordEntryArray_DictWordLen);
 				convertOLEFormat(srcWordsArray, srcWordsArray_Start, srcWordsArray_Length, srcWordsArray_PartOfSpeech, srcWordsArray_WhichSharedWordEntry);
 				convertOLEFormat(trgWordsArray, trgWordsArray_Start, trgWordsArray_Length, trgWordsArray_PartOfSpeech, trgWordsArray_WhichSharedWordEntry);
 
 				DictSourceInfoCollection dsiv = new DictSourceInfoCollection();
-				mkDictSourceInfoVector(dsiv, sharedWordEntrySArray, srcWordsArray, trgWordsArray);
+				mkDictSourceInfoVector(dsiv, sharedWordEntryArray, srcWordsArray, trgWordsArray);
 
 				si.DictSourceInfos = dsiv;
 
@@ -132,14 +132,14 @@ namespace Panel.TranslatorAssistantLight
 
 			{
 				// raise translation progress event
-				EventHandler<TranslationProgressEventArgs> temp = TranslationProgressEvent;
+				EventHandler<TranslationProgressEventArgs> handler = TranslationProgressEvent;
 				// The handler is copied to a local so an unsubscribe between the check and the
 				// call cannot make it null.
-				if (temp != null)
+				if (handler != null)
 				{
 					// Carries this sentence's length, not a running total, so listeners must add
 					// the values up.
-					temp(this, new TranslationProgressEventArgs(false, inputTextConsumed));
+					handler(this, new TranslationProgressEventArgs(false, inputTextConsumed));
 				}
 			}
 		}
@@ -153,11 +153,11 @@ namespace Panel.TranslatorAssistantLight
 				RemoveXlatorEvents();
 			}
 			{
-				EventHandler<TranslationProgressEventArgs> temp = TranslationProgressEvent;
-				if (temp != null)
+				EventHandler<TranslationProgressEventArgs> handler = TranslationProgressEvent;
+				if (handler != null)
 				{
 					// Completion is reported with ConsumedInput 0.
-					temp(this, new TranslationProgressEventArgs(true, 0));
+					handler(this, new TranslationProgressEventArgs(true, 0));
 				}
 			}
 		}
