@@ -1,7 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
-using XlatorHelper = LVXHELPERLib.XlateHelperClass;
+using LVXHELPERLib;
 
 
 namespace Panel.TranslatorAssistantLight
@@ -24,7 +24,7 @@ namespace Panel.TranslatorAssistantLight
 
 		/// <param name="xlator">XlateHelper object already Initialized, from Dalletia 4.5</param>
 		/// <param name="sentences">Result of translation is stored in here.</param>
-		public Translator(XlatorHelper xlator, SentenceCollection sentences) 
+		public Translator(XlateHelperClass xlator, SentenceCollection sentences) 
 		{
 			fXlator = xlator;
 			fSentences = sentences;
@@ -282,7 +282,7 @@ namespace Panel.TranslatorAssistantLight
 		}
 
 
-		private XlatorHelper fXlator; // Translator helper object we are encapsulating.
+		private XlateHelperClass fXlator; // Translator helper object we are encapsulating.
 		private SentenceCollection fSentences; // We store results of translation here.
 		/// <summary>
 		/// Set by StartTranslation on the caller's thread and cleared by fXlator_Done on the engine
