@@ -32,7 +32,7 @@ namespace Panel.TranslatorAssistantLight
 		private Translator fTranslator;
 		private HtmlFactory fHtmlFactory;
 		private TabPage fActiveTabPage;
-		private HtmlElementCollection fCurrentWord;
+		private HtmlElementCollection fSentenceElements;
 		private string fSentenceIndex;
 		private string fWordIndex;
 		private System.Array m_styles;
@@ -433,13 +433,13 @@ namespace Panel.TranslatorAssistantLight
 			sz = graph.MeasureString(original, font);
 			if (sz.Width > width && linebuf.Length > 0)
 			{
-				SizeF szsp;
-				szsp = graph.MeasureString("...", font);
+				SizeF szEllipsis;
+				szEllipsis = graph.MeasureString("...", font);
 				while (linebuf.Length > 0)
 				{
 					linebuf.Remove(linebuf.Length - 1, 1);
 					sz = graph.MeasureString(linebuf.ToString(), font);
-					if (sz.Width < width - szsp.Width)
+					if (sz.Width < width - szEllipsis.Width)
 					{
 						break;
 					}
@@ -454,8 +454,8 @@ namespace Panel.TranslatorAssistantLight
 		{
 			for (int i = 0; i < m_styles.Length; i++)
 			{
-				string tmp = (string)m_styles.GetValue(i);
-				if (tmp == style)
+				string engineStyle = (string)m_styles.GetValue(i);
+				if (engineStyle == style)
 				{
 					return (string)m_uiStyles.GetValue(i);
 				}
@@ -644,20 +644,20 @@ namespace Panel.TranslatorAssistantLight
 		}
 
 		#region ペア探し
-		private bool FindPair(HtmlElement spSrc)
+		private bool FindPair(HtmlElement wordElement)
 		{
 			bool bRet = false;
 			try
 			{
-				// The old highlight is removed before fCurrentWord is reset, because ChangeColor
-				// reads fCurrentWord and fWordIndex.
+				// The old highlight is removed before fSentenceElements is reset, because ChangeColor
+				// reads fSentenceElements and fWordIndex.
 				ChangeColor(false);
-				fCurrentWord = null;
-				if (GetSelectedSentenceCollection(spSrc))
+				fSentenceElements = null;
+				if (GetSelectedSentenceCollection(wordElement))
 				{
 					// The word index changes only when the enclosing block was found. Errors are
 					// swallowed and return false.
-					fWordIndex = spSrc.Id;
+					fWordIndex = wordElement.Id;
 				}
 				ChangeColor(true);
 				bRet = true;
@@ -668,7 +668,7 @@ namespace Panel.TranslatorAssistantLight
 			return bRet;
 		}
 
-		private bool GetSelectedSentenceCollection(HtmlElement spSrc)
+		private bool GetSelectedSentenceCollection(HtmlElement wordElement)
 		{
 			bool bRet = false;
 			try
@@ -676,37 +676,37 @@ namespace Panel.TranslatorAssistantLight
 				string id = "";
 
 				// <TR>を探す
-				HtmlElement addTest = spSrc;
+				HtmlElement element = wordElement;
 				// Walks up from the clicked word. The id of each TR passed is kept, so the last TR
 				// below the stop element wins. The walk stops at TBODY or at an element whose id
 				// is "G", and all of that element's descendants become the highlight scope.
 				while (true)
 				{
-					string tmpId = addTest.Id;
-					string tmpName = addTest.TagName;
-					if (tmpName == "TR")
+					string elementId = element.Id;
+					string tagName = element.TagName;
+					if (tagName == "TR")
 					{
-						id = tmpId;
+						id = elementId;
 					}
-					if ((tmpName == "TBODY") || (tmpId == "G"))
+					if ((tagName == "TBODY") || (elementId == "G"))
 					{
 						break;
 					}
-					HtmlElement parent = addTest.Parent;
+					HtmlElement parent = element.Parent;
 					if (parent != null)
 					{
-						addTest = parent;
+						element = parent;
 					}
 				}
-				fCurrentWord = addTest.All;
+				fSentenceElements = element.All;
 				fSentenceIndex = id;
 				bRet = true;
 			}
 			catch
 			{
-				if (fCurrentWord != null)
+				if (fSentenceElements != null)
 				{
-					fCurrentWord = null;
+					fSentenceElements = null;
 				}
 			}
 			return bRet;
@@ -721,11 +721,11 @@ namespace Panel.TranslatorAssistantLight
 		{
 			try
 			{
-				if (fCurrentWord != null)
+				if (fSentenceElements != null)
 				{
 					// Every element in scope whose id equals fWordIndex is colored or uncolored.
 					// On any error the scope is dropped.
-					foreach (HtmlElement h in fCurrentWord)
+					foreach (HtmlElement h in fSentenceElements)
 					{
 						string id = h.Id;
 						if (fWordIndex == id)
@@ -744,9 +744,9 @@ namespace Panel.TranslatorAssistantLight
 			}
 			catch
 			{
-				if (fCurrentWord != null)
+				if (fSentenceElements != null)
 				{
-					fCurrentWord = null;
+					fSentenceElements = null;
 				}
 			}
 		}
@@ -1230,23 +1230,23 @@ namespace Panel.TranslatorAssistantLight
 		{
 			add
 			{
-				EventHandler em;
-				EventHandler rem;
+				EventHandler oldHandler;
+				EventHandler newHandler;
 				do
 				{
-					em = this.TouchMouseEnterEvent;
-					rem = (EventHandler)Delegate.Combine(em, value);
-				} while (em != System.Threading.Interlocked.CompareExchange(ref this.TouchMouseEnterEvent, rem, em));
+					oldHandler = this.TouchMouseEnterEvent;
+					newHandler = (EventHandler)Delegate.Combine(oldHandler, value);
+				} while (oldHandler != System.Threading.Interlocked.CompareExchange(ref this.TouchMouseEnterEvent, newHandler, oldHandler));
 			}
 			remove
 			{
-				EventHandler em;
-				EventHandler rem;
+				EventHandler oldHandler;
+				EventHandler newHandler;
 				do
 				{
-					em = this.TouchMouseEnterEvent;
-					rem = (EventHandler)Delegate.Remove(em, value);
-				} while (em != System.Threading.Interlocked.CompareExchange(ref this.TouchMouseEnterEvent, rem, em));
+					oldHandler = this.TouchMouseEnterEvent;
+					newHandler = (EventHandler)Delegate.Remove(oldHandler, value);
+				} while (oldHandler != System.Threading.Interlocked.CompareExchange(ref this.TouchMouseEnterEvent, newHandler, oldHandler));
 			}
 		}
 
@@ -1256,23 +1256,23 @@ namespace Panel.TranslatorAssistantLight
 		{
 			add
 			{
-				EventHandler em;
-				EventHandler rem;
+				EventHandler oldHandler;
+				EventHandler newHandler;
 				do
 				{
-					em = this.TouchMouseLeaveEvent;
-					rem = (EventHandler)Delegate.Combine(em, value);
-				} while (em != System.Threading.Interlocked.CompareExchange(ref this.TouchMouseLeaveEvent, rem, em));
+					oldHandler = this.TouchMouseLeaveEvent;
+					newHandler = (EventHandler)Delegate.Combine(oldHandler, value);
+				} while (oldHandler != System.Threading.Interlocked.CompareExchange(ref this.TouchMouseLeaveEvent, newHandler, oldHandler));
 			}
 			remove
 			{
-				EventHandler em;
-				EventHandler rem;
+				EventHandler oldHandler;
+				EventHandler newHandler;
 				do
 				{
-					em = this.TouchMouseLeaveEvent;
-					rem = (EventHandler)Delegate.Remove(em, value);
-				} while (em != System.Threading.Interlocked.CompareExchange(ref this.TouchMouseLeaveEvent, rem, em));
+					oldHandler = this.TouchMouseLeaveEvent;
+					newHandler = (EventHandler)Delegate.Remove(oldHandler, value);
+				} while (oldHandler != System.Threading.Interlocked.CompareExchange(ref this.TouchMouseLeaveEvent, newHandler, oldHandler));
 			}
 		}
 
