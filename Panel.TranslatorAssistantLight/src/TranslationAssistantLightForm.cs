@@ -140,7 +140,7 @@ namespace Panel.TranslatorAssistantLight
 			f.Bounds = frameRect;
 		}
 
-		#region LaunchParametersProcése
+		#region LaunchParametersProcess
 
 		#region IKoryaAppletInterface メンバ
 
