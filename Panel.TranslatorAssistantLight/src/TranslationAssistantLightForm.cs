@@ -776,7 +776,7 @@ namespace Panel.TranslatorAssistantLight
 			}
 			miPrint.Enabled = activated;
 			miPreview.Enabled = activated;
-			miPrinterSetteings.Enabled = activated;
+			miPrinterSettings.Enabled = activated;
 
 		}
 
@@ -800,7 +800,7 @@ namespace Panel.TranslatorAssistantLight
 			}
 		}
 
-		private void miPrinterSetteings_Click(object sender, EventArgs e)
+		private void miPrinterSettings_Click(object sender, EventArgs e)
 		{
 			WebBrowser webBrowser = tabViewer.SelectedTab.Controls.OfType<WebBrowser>().FirstOrDefault();
 			if (webBrowser != null && webBrowser.Document != null)

@@ -46,7 +46,7 @@ namespace Panel.TranslatorAssistantLight
 			this.miPrint = new System.Windows.Forms.ToolStripMenuItem();
 			this.miPreview = new System.Windows.Forms.ToolStripMenuItem();
 			this.toolStripSeparator1 = new System.Windows.Forms.ToolStripSeparator();
-			this.miPrinterSetteings = new System.Windows.Forms.ToolStripMenuItem();
+			this.miPrinterSettings = new System.Windows.Forms.ToolStripMenuItem();
 			this.btLoadEditor = new System.Windows.Forms.ToolStripButton();
 			this.toolStripSeparator4 = new System.Windows.Forms.ToolStripSeparator();
 			this.btLookup = new System.Windows.Forms.ToolStripButton();
@@ -244,7 +244,7 @@ namespace Panel.TranslatorAssistantLight
             this.miPrint,
             this.miPreview,
             this.toolStripSeparator1,
-            this.miPrinterSetteings});
+            this.miPrinterSettings});
 			this.btPrintEtc.Image = ((System.Drawing.Image)(resources.GetObject("btPrintEtc.Image")));
 			this.btPrintEtc.ImageTransparentColor = System.Drawing.Color.Magenta;
 			this.btPrintEtc.Name = "btPrintEtc";
@@ -275,12 +275,12 @@ namespace Panel.TranslatorAssistantLight
 			this.toolStripSeparator1.Name = "toolStripSeparator1";
 			this.toolStripSeparator1.Size = new System.Drawing.Size(157, 6);
 			// 
-			// miPrinterSetteings
+			// miPrinterSettings
 			// 
-			this.miPrinterSetteings.Name = "miPrinterSetteings";
-			this.miPrinterSetteings.Size = new System.Drawing.Size(160, 22);
-			this.miPrinterSetteings.Text = "ページ設定(&T)...";
-			this.miPrinterSetteings.Click += new System.EventHandler(this.miPrinterSetteings_Click);
+			this.miPrinterSettings.Name = "miPrinterSettings";
+			this.miPrinterSettings.Size = new System.Drawing.Size(160, 22);
+			this.miPrinterSettings.Text = "ページ設定(&T)...";
+			this.miPrinterSettings.Click += new System.EventHandler(this.miPrinterSettings_Click);
 			// 
 			// btLoadEditor
 			// 
@@ -736,7 +736,7 @@ namespace Panel.TranslatorAssistantLight
 		private System.Windows.Forms.ToolStripMenuItem miPrint;
 		private System.Windows.Forms.ToolStripMenuItem miPreview;
 		private System.Windows.Forms.ToolStripSeparator toolStripSeparator1;
-		private System.Windows.Forms.ToolStripMenuItem miPrinterSetteings;
+		private System.Windows.Forms.ToolStripMenuItem miPrinterSettings;
 		private System.Windows.Forms.ContextMenuStrip contextMenu;
 		private System.Windows.Forms.ToolStripMenuItem cmCopy;
 		private System.Windows.Forms.ToolStripSeparator toolStripSeparator5;
