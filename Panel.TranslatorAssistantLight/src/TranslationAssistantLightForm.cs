@@ -323,8 +323,7 @@ namespace Panel.TranslatorAssistantLight
 				{
 					fCurrentStyleName = "";
 				}
-				object uiNames = fXlateHelper.GetUIPrefsNames2(fCurrentLanguagePair, prefsNames);
-				m_uiStyles = (System.Array)uiNames;
+				m_uiStyles = (System.Array)fXlateHelper.GetUIPrefsNames2(fCurrentLanguagePair, prefsNames);
 				SetupStyleMenu(fCurrentLanguagePair);
 				SetStyle(fCurrentStyleName, true);
 			}
