@@ -4,7 +4,7 @@ using Xunit;
 
 namespace TranslatorViewer.Tests
 {
-	/// <summary>J24: the four HTML views of translated sentences with dictionary spans.</summary>
+	/// <summary>The four HTML views of translated sentences with dictionary spans.</summary>
 	public class HtmlFactoryTests
 	{
 		const string Src0 = "<label id='0'>ab</label><label id='1'>&amp;c</label>";

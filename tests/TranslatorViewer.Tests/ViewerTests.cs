@@ -15,7 +15,7 @@ using Xunit;
 
 namespace TranslatorViewer.Tests
 {
-	/// <summary>J16: the translation viewer, launched by its ProgID through the engine's launcher.</summary>
+	/// <summary>The translation viewer, launched by its ProgID through the engine's launcher.</summary>
 	public class ViewerTests : IDisposable
 	{
 		const string EJ = "English to Japanese";
