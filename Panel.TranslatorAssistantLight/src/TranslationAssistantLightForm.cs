@@ -453,8 +453,8 @@ namespace Panel.TranslatorAssistantLight
 		{
 			for (int i = 0; i < m_styles.Length; i++)
 			{
-				string engineStyle = (string)m_styles.GetValue(i);
-				if (engineStyle == style)
+				string styleName = (string)m_styles.GetValue(i);
+				if (styleName == style)
 				{
 					return (string)m_uiStyles.GetValue(i);
 				}
