@@ -44,10 +44,10 @@ namespace AddinCommonLibrary
 		private const string fStatusRegistryKey
 			= "Software\\DalleTia_Corp\\KoryaV19\\Addin2007";
 		// 各キーの名称
-		private const string fEngiePairName = "EnginePair";
-		private const string fEngieSourceName = "EngineSource";
-		private const string fEngieTargetName = "EngineTarget";
-		private const string fEngieStyleName = "EngineStyle";
+		private const string fEnginePairName = "EnginePair";
+		private const string fEngineSourceName = "EngineSource";
+		private const string fEngineTargetName = "EngineTarget";
+		private const string fEngineStyleName = "EngineStyle";
 
 		private const string fHelpInfoKey = "SOFTWARE\\DalleTia_Corp\\KoryaV19";
 		private const string fHelpInfoName = "InstallFolder";
@@ -908,10 +908,10 @@ namespace AddinCommonLibrary
 							key, Microsoft.Win32.RegistryKeyPermissionCheck
 								.ReadWriteSubTree
 						);
-				fEnginePair = (string)reg.GetValue(fEngiePairName, fEnginePair);
-				fSourceLanguage = (string)reg.GetValue(fEngieSourceName, fSourceLanguage);
-				fTargetLanguage = (string)reg.GetValue(fEngieTargetName, fTargetLanguage);
-				fEngineStyle = (string)reg.GetValue(fEngieStyleName, fEngineStyle);
+				fEnginePair = (string)reg.GetValue(fEnginePairName, fEnginePair);
+				fSourceLanguage = (string)reg.GetValue(fEngineSourceName, fSourceLanguage);
+				fTargetLanguage = (string)reg.GetValue(fEngineTargetName, fTargetLanguage);
+				fEngineStyle = (string)reg.GetValue(fEngineStyleName, fEngineStyle);
 				reg.Close();
 			}
 			catch
@@ -941,10 +941,10 @@ namespace AddinCommonLibrary
 								.ReadWriteSubTree
 						);
 				// 現在の状態をレジストリに書き込む
-				reg.SetValue(fEngiePairName, fEnginePair);
-				reg.SetValue(fEngieSourceName, fSourceLanguage);
-				reg.SetValue(fEngieTargetName, fTargetLanguage);
-				reg.SetValue(fEngieStyleName, fEngineStyle);
+				reg.SetValue(fEnginePairName, fEnginePair);
+				reg.SetValue(fEngineSourceName, fSourceLanguage);
+				reg.SetValue(fEngineTargetName, fTargetLanguage);
+				reg.SetValue(fEngineStyleName, fEngineStyle);
 				reg.Close();
 			}
 			catch
