@@ -76,7 +76,7 @@ namespace AddinCommonLibrary
 		private Array fTargetLanguagesUI = null;
 		private Array fEngineStylesUI = null;
 
-		private DispatcherTimer panelTimer;
+		private DispatcherTimer touchTimer;
 
 		private LOGICALTECHTOUCHLIBLib.LogicalTechTouchLib m_TouchLib;
 		private Rectangle m_LastTouchRect;
@@ -114,10 +114,10 @@ namespace AddinCommonLibrary
 
 				g_TranslationOK = true;
 				//タッチ用のタイマー初期化
-				panelTimer = new DispatcherTimer();
-				panelTimer.Tick += new EventHandler(panelTimer_Tick);
+				touchTimer = new DispatcherTimer();
+				touchTimer.Tick += new EventHandler(touchTimer_Tick);
 				// The timer fires every 500 ms, but only while SetTouch(true, ...) has started it.
-				panelTimer.Interval = new System.TimeSpan(0, 0, 0, 0, 500);
+				touchTimer.Interval = new System.TimeSpan(0, 0, 0, 0, 500);
 
 				fexcelhelper = new AddinExcelHelper();
 			}
@@ -127,13 +127,13 @@ namespace AddinCommonLibrary
 		}
 
 		// Touch check timer
-		private void panelTimer_Tick(Object sender, EventArgs e)
+		private void touchTimer_Tick(Object sender, EventArgs e)
 		{
 			try
 			{
 				// The timer is stopped while the hover check runs and restarted afterwards, so a
 				// slow COM or UI Automation call cannot cause a second tick to run over it.
-				panelTimer.Stop();
+				touchTimer.Stop();
 
 				// While the pointer is over one of the result forms, nothing is read, so the form
 				// does not replace its own contents with text taken from under itself.
@@ -146,7 +146,7 @@ namespace AddinCommonLibrary
 				}
 
 				//タイマーを再開
-				panelTimer.Start();
+				touchTimer.Start();
 			}
 			catch (Exception)
 			{
@@ -184,12 +184,12 @@ namespace AddinCommonLibrary
 					m_lastTouchLangPair = String.Empty;
 					m_lastTouchTranStyle = String.Empty;
 					//タッチ用のタイマーを開始
-					panelTimer.Start();
+					touchTimer.Start();
 				}
 				else
 				{
 					//タッチ用のタイマーを停止
-					panelTimer.Stop();
+					touchTimer.Stop();
 				}
 			}
 			catch (Exception ex)
