@@ -96,7 +96,7 @@ namespace AddinCommonLibrary
 
 		private string currentname;
 
-		private String pastSTR = "";
+		private String m_lastSentText = "";
 		private bool IsWIN10;
 
 		/// <summary>
@@ -205,7 +205,7 @@ namespace AddinCommonLibrary
 			try
 			{
 				bool success = false;
-				string str = "";
+				string touchText = "";
 
 				if (!IsWIN10)
 				{
@@ -251,12 +251,12 @@ namespace AddinCommonLibrary
 								if (touchSentence != null && touchSentence != string.Empty)
 								{
 									// The sentence is the result even when it is the one last
-									// seen, so the fallback below does not replace it; pastSTR
+									// seen, so the fallback below does not replace it; m_lastSentText
 									// keeps it from being sent twice.
 									m_lastTouchSentence = touchSentence;
 									m_lastTouchLangPair = fEnginePair;
 									m_lastTouchTranStyle = fEngineStyle;
-									str = touchSentence;
+									touchText = touchSentence;
 									success = true;
 								}
 							}
@@ -295,7 +295,7 @@ namespace AddinCommonLibrary
 
 									// The first word is already marked as the result, so it is
 									// shown even when the dictionary lookup below finds nothing.
-									str = firstWord;
+									touchText = firstWord;
 									success = true;
 
 									fXlateHelper.SetEnginePairAndPrefs(fEnginePair, fEngineStyle);
@@ -313,7 +313,7 @@ namespace AddinCommonLibrary
 											m_lastTouchWord = touchWord;
 											m_lastTouchLangPair = fEnginePair;
 											m_lastTouchTranStyle = fEngineStyle;
-											str = touchWord;
+											touchText = touchWord;
 										}
 									}
 								}
@@ -334,18 +334,18 @@ namespace AddinCommonLibrary
 						// set. It takes 0 to read a sentence and 1 to read a word.
 						if (this.currentname == "EXCEL" | IsWIN10)
 						{
-							int lastress = 0;
+							int touchCommand = 0;
 							if (this.m_watchCommand == WATCHCOMMAND.LOOKUP)
-								lastress = 1;
+								touchCommand = 1;
 							/* CMD = 0 > SENTENCE, 1 > WORD */
-							str = fexcelhelper.GetTouchWord(lastress, pt.X, pt.Y);
+							touchText = fexcelhelper.GetTouchWord(touchCommand, pt.X, pt.Y);
 						}
 						else
 						{
-							object Patternobj;
-							if (element.TryGetCurrentPattern(TextPattern.Pattern, out Patternobj))
+							object patternObject;
+							if (element.TryGetCurrentPattern(TextPattern.Pattern, out patternObject))
 							{
-								TextPattern textpattern = (TextPattern)Patternobj;
+								TextPattern textpattern = (TextPattern)patternObject;
 								TextPatternRange range = textpattern.RangeFromPoint(new System.Windows.Point(pt.X, pt.Y));
 								if (range != null)
 								{
@@ -364,11 +364,11 @@ namespace AddinCommonLibrary
 									}
 
 									// -1 asks for the whole range with no length limit.
-									str = range.GetText(-1);
+									touchText = range.GetText(-1);
 								}
 							}
 						}
-						if (str.Length > 0)
+						if (touchText.Length > 0)
 							success = true;
 					}
 				}
@@ -376,21 +376,21 @@ namespace AddinCommonLibrary
 				if (success)
 				{
 					// Sentence의 마지막 행에 <|>가 있으면 제거한다.
-					if (str.EndsWith("\u000B"))
-							str = str.Substring(0, str.Length - 1);
-					// pastSTR stops identical text from being sent again, whichever path produced
+					if (touchText.EndsWith("\u000B"))
+							touchText = touchText.Substring(0, touchText.Length - 1);
+					// m_lastSentText stops identical text from being sent again, whichever path produced
 					// it.
-					if (str != pastSTR)
+					if (touchText != m_lastSentText)
 					{
-						pastSTR = str;
+						m_lastSentText = touchText;
 						switch (m_watchCommand)
 						{
 							case WATCHCOMMAND.TRANSLATE:
-								TranslateTouchCommand(str);
+								TranslateTouchCommand(touchText);
 								break;
 
 							case WATCHCOMMAND.LOOKUP:
-								LookupTouchCommand(str);
+								LookupTouchCommand(touchText);
 								break;
 						}
 					}
