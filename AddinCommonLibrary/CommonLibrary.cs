@@ -94,7 +94,7 @@ namespace AddinCommonLibrary
 
 		private AddinExcelHelper fexcelhelper;
 
-		private string currentname;
+		private string currentProgramName;
 
 		private String m_lastSentText = "";
 		private bool IsWIN10;
@@ -327,12 +327,12 @@ namespace AddinCommonLibrary
 				if (!success)
 				{
 					Point pt = Cursor.Position;
-					AutomationElement element = GetElement(this.currentname);
+					AutomationElement element = GetElement(this.currentProgramName);
 					if (element != null)
 					{
 						// The Excel helper is used for Excel, and for any host when IsWIN10 is
 						// set. It takes 0 to read a sentence and 1 to read a word.
-						if (this.currentname == "EXCEL" | IsWIN10)
+						if (this.currentProgramName == "EXCEL" | IsWIN10)
 						{
 							int touchCommand = 0;
 							if (this.m_watchCommand == WATCHCOMMAND.LOOKUP)
@@ -406,8 +406,8 @@ namespace AddinCommonLibrary
 		{
 			// Only the first process with this name is used. The name must be given without
 			// ".exe", for example "EXCEL".
-			Process[] MSWORD = Process.GetProcessesByName(programname);
-			AutomationElement root = AutomationElement.FromHandle(MSWORD[0].MainWindowHandle);
+			Process[] processes = Process.GetProcessesByName(programname);
+			AutomationElement root = AutomationElement.FromHandle(processes[0].MainWindowHandle);
 			return root;
 		}
 
@@ -447,7 +447,7 @@ namespace AddinCommonLibrary
 		/// </summary>
 		public void ShowWatchForm(int command, string currentprogram)
 		{
-			currentname = currentprogram;
+			currentProgramName = currentprogram;
 			if (command == 1)
 			{
 				m_watchCommand = WATCHCOMMAND.TRANSLATE;
