@@ -707,13 +707,13 @@ namespace AddinCommonLibrary
 					}
 					fEnginePairsUI = Array.CreateInstance(typeof(string),
 						fEnginePairs.Length);
-					foreach (string strLang in fEnginePairs)
+					foreach (string strPair in fEnginePairs)
 					{
 						fEnginePairsUI.SetValue
 							(
 								fXlateHelper.GetUILanguagePair
 									(
-										strLang, LVXHELPERLib.UILANGUAGESHORTCUT
+										strPair, LVXHELPERLib.UILANGUAGESHORTCUT
 											.UILANGUAGE_SHORTCUT_FALSE),
 										k
 							);
@@ -805,12 +805,12 @@ namespace AddinCommonLibrary
 					if (fXlateHelper.IsEngineAvailable(fEnginePair) == 0)
 					{
 						// 翻訳エンジン組み合わせでループ
-						foreach (string strLang in fEnginePairs)
+						foreach (string strPair in fEnginePairs)
 						{
 							// 利用可能な組み合わせであれば
-							if (fXlateHelper.IsEngineAvailable(strLang) != 0)
+							if (fXlateHelper.IsEngineAvailable(strPair) != 0)
 							{
-								fEnginePair = strLang;
+								fEnginePair = strPair;
 								EnginePairToSourceTarget();
 								break;
 							}
@@ -1182,8 +1182,8 @@ namespace AddinCommonLibrary
 				// If the current pair is not in the list, the index is -1. GetValue then throws,
 				// and false is returned.
 				int index = Array.IndexOf(fEnginePairs, fEnginePair);
-				string strCancel = (string)fEnginePairsUI.GetValue(index);
-				fVBAHelper.ShowCancelDialog(strCancel);
+				string strCaption = (string)fEnginePairsUI.GetValue(index);
+				fVBAHelper.ShowCancelDialog(strCaption);
 			}
 			catch
 			{
