@@ -407,8 +407,7 @@ namespace AddinCommonLibrary
 			// Only the first process with this name is used. The name must be given without
 			// ".exe", for example "EXCEL".
 			Process[] processes = Process.GetProcessesByName(programname);
-			AutomationElement root = AutomationElement.FromHandle(processes[0].MainWindowHandle);
-			return root;
+			return AutomationElement.FromHandle(processes[0].MainWindowHandle);
 		}
 
 		// タッチで翻訳させる
