@@ -599,7 +599,7 @@ namespace AddinCommonLibrary
 			// クリックで処理
 			switch (command)
 			{
-				case 0:		// タッチ訳読み
+				case (int)WATCHCOMMAND.TRANSLATE:		// タッチ訳読み
 					if (fTouchTranslationForm != null && fTouchTranslationForm.Visible)
 					{
 						success = true;
@@ -607,7 +607,7 @@ namespace AddinCommonLibrary
 					}
 					break;
 
-				case 1:		// タッチ辞書引き
+				case (int)WATCHCOMMAND.LOOKUP:		// タッチ辞書引き
 					{
 						if (fTouchLookupForm != null && fTouchLookupForm.Visible)
 						{
