@@ -44,7 +44,7 @@ namespace CommonLibrary.Tests
 			return Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Visible && Controls(f).Any(c => c.Text.Contains(text)));
 		}
 
-		// J1: the engine choices are read back from the registry, with defaults before any save.
+		// The engine choices are read back from the registry, with defaults before any save.
 		[Fact]
 		public void EngineStatusHasDefaultsAndIsKeptInTheRegistry()
 		{
@@ -64,7 +64,7 @@ namespace CommonLibrary.Tests
 				new[] { next.CurrentEnginePair, next.CurrentEngineSource, next.CurrentEngineTarget, next.CurrentEngineStyle });
 		}
 
-		// J3: two pairs give the pairs, languages and styles with their UI names; a pair change resets the style.
+		// Two pairs give the pairs, languages and styles with their UI names; a pair change resets the style.
 		[Fact]
 		public void TwoPairsListPairsLanguagesAndStyles()
 		{
@@ -90,7 +90,7 @@ namespace CommonLibrary.Tests
 			Assert.Equal("Technical", fLib.CurrentEngineStyle);
 		}
 
-		// J3: more pairs list every language; an unavailable pair moves to the first available one.
+		// More pairs list every language; an unavailable pair moves to the first available one.
 		[Fact]
 		public void MorePairsMoveToAnAvailablePair()
 		{
@@ -167,7 +167,7 @@ namespace CommonLibrary.Tests
 			Assert.Equal("Hello.", TAROHELPERLib.HelperCom.LastSpokenText);
 		}
 
-		// J13's part: help opens the file under the install folder at the topic.
+		// Help opens the file under the install folder at the topic.
 		[Fact]
 		public void HelpAsksTheViewerForTheFileAndTopic()
 		{
@@ -187,7 +187,7 @@ namespace CommonLibrary.Tests
 			}
 		}
 
-		// J14's part: the touch windows are shown, found and hidden.
+		// The touch windows are shown, found and hidden.
 		[Fact]
 		public void TouchWindowsShowAndHide()
 		{
@@ -205,7 +205,7 @@ namespace CommonLibrary.Tests
 			Assert.False(fLib.ExsitWatchForm(0));
 		}
 
-		// J14's part: the sentence under the pointer goes to the viewer once; the word to the dictionary.
+		// The sentence under the pointer goes to the viewer once; the word to the dictionary.
 		[Fact]
 		public void HoveredTextGoesToTheViewerAndTheDictionary()
 		{
