@@ -44,10 +44,10 @@ namespace AddinCommonLibrary
 		private const string fStatusRegistryKey
 			= "Software\\DalleTia_Corp\\KoryaV19\\Addin2007";
 		// 各キーの名称
-		private const string fEngiePairName = "EnginePair";
-		private const string fEngieSourceName = "EngineSource";
-		private const string fEngieTargetName = "EngineTarget";
-		private const string fEngieStyleName = "EngineStyle";
+		private const string fEnginePairName = "EnginePair";
+		private const string fEngineSourceName = "EngineSource";
+		private const string fEngineTargetName = "EngineTarget";
+		private const string fEngineStyleName = "EngineStyle";
 
 		private const string fHelpInfoKey = "SOFTWARE\\DalleTia_Corp\\KoryaV19";
 		private const string fHelpInfoName = "InstallFolder";
@@ -76,7 +76,7 @@ namespace AddinCommonLibrary
 		private Array fTargetLanguagesUI = null;
 		private Array fEngineStylesUI = null;
 
-		private DispatcherTimer panelTimer;
+		private DispatcherTimer touchTimer;
 
 		private LOGICALTECHTOUCHLIBLib.LogicalTechTouchLib m_TouchLib;
 		private Rectangle m_LastTouchRect;
@@ -94,9 +94,9 @@ namespace AddinCommonLibrary
 
 		private AddinExcelHelper fexcelhelper;
 
-		private string currentname;
+		private string currentProgramName;
 
-		private String pastSTR = "";
+		private String m_lastSentText = "";
 		private bool IsWIN10;
 
 		/// <summary>
@@ -114,10 +114,10 @@ namespace AddinCommonLibrary
 
 				g_TranslationOK = true;
 				//タッチ用のタイマー初期化
-				panelTimer = new DispatcherTimer();
-				panelTimer.Tick += new EventHandler(panelTimer_Tick);
+				touchTimer = new DispatcherTimer();
+				touchTimer.Tick += new EventHandler(touchTimer_Tick);
 				// The timer fires every 500 ms, but only while SetTouch(true, ...) has started it.
-				panelTimer.Interval = new System.TimeSpan(0, 0, 0, 0, 500);
+				touchTimer.Interval = new System.TimeSpan(0, 0, 0, 0, 500);
 
 				fexcelhelper = new AddinExcelHelper();
 			}
@@ -127,13 +127,13 @@ namespace AddinCommonLibrary
 		}
 
 		// Touch check timer
-		private void panelTimer_Tick(Object sender, EventArgs e)
+		private void touchTimer_Tick(Object sender, EventArgs e)
 		{
 			try
 			{
 				// The timer is stopped while the hover check runs and restarted afterwards, so a
 				// slow COM or UI Automation call cannot cause a second tick to run over it.
-				panelTimer.Stop();
+				touchTimer.Stop();
 
 				// While the pointer is over one of the result forms, nothing is read, so the form
 				// does not replace its own contents with text taken from under itself.
@@ -146,7 +146,7 @@ namespace AddinCommonLibrary
 				}
 
 				//タイマーを再開
-				panelTimer.Start();
+				touchTimer.Start();
 			}
 			catch (Exception)
 			{
@@ -184,12 +184,12 @@ namespace AddinCommonLibrary
 					m_lastTouchLangPair = String.Empty;
 					m_lastTouchTranStyle = String.Empty;
 					//タッチ用のタイマーを開始
-					panelTimer.Start();
+					touchTimer.Start();
 				}
 				else
 				{
 					//タッチ用のタイマーを停止
-					panelTimer.Stop();
+					touchTimer.Stop();
 				}
 			}
 			catch (Exception ex)
@@ -205,7 +205,7 @@ namespace AddinCommonLibrary
 			try
 			{
 				bool success = false;
-				string str = "";
+				string touchText = "";
 
 				if (!IsWIN10)
 				{
@@ -251,12 +251,12 @@ namespace AddinCommonLibrary
 								if (touchSentence != null && touchSentence != string.Empty)
 								{
 									// The sentence is the result even when it is the one last
-									// seen, so the fallback below does not replace it; pastSTR
+									// seen, so the fallback below does not replace it; m_lastSentText
 									// keeps it from being sent twice.
 									m_lastTouchSentence = touchSentence;
 									m_lastTouchLangPair = fEnginePair;
 									m_lastTouchTranStyle = fEngineStyle;
-									str = touchSentence;
+									touchText = touchSentence;
 									success = true;
 								}
 							}
@@ -295,7 +295,7 @@ namespace AddinCommonLibrary
 
 									// The first word is already marked as the result, so it is
 									// shown even when the dictionary lookup below finds nothing.
-									str = firstWord;
+									touchText = firstWord;
 									success = true;
 
 									fXlateHelper.SetEnginePairAndPrefs(fEnginePair, fEngineStyle);
@@ -313,7 +313,7 @@ namespace AddinCommonLibrary
 											m_lastTouchWord = touchWord;
 											m_lastTouchLangPair = fEnginePair;
 											m_lastTouchTranStyle = fEngineStyle;
-											str = touchWord;
+											touchText = touchWord;
 										}
 									}
 								}
@@ -327,25 +327,25 @@ namespace AddinCommonLibrary
 				if (!success)
 				{
 					Point pt = Cursor.Position;
-					AutomationElement element = GetElement(this.currentname);
+					AutomationElement element = GetElement(this.currentProgramName);
 					if (element != null)
 					{
 						// The Excel helper is used for Excel, and for any host when IsWIN10 is
 						// set. It takes 0 to read a sentence and 1 to read a word.
-						if (this.currentname == "EXCEL" | IsWIN10)
+						if (this.currentProgramName == "EXCEL" | IsWIN10)
 						{
-							int lastress = 0;
+							int touchCommand = 0;
 							if (this.m_watchCommand == WATCHCOMMAND.LOOKUP)
-								lastress = 1;
+								touchCommand = 1;
 							/* CMD = 0 > SENTENCE, 1 > WORD */
-							str = fexcelhelper.GetTouchWord(lastress, pt.X, pt.Y);
+							touchText = fexcelhelper.GetTouchWord(touchCommand, pt.X, pt.Y);
 						}
 						else
 						{
-							object Patternobj;
-							if (element.TryGetCurrentPattern(TextPattern.Pattern, out Patternobj))
+							object patternObject;
+							if (element.TryGetCurrentPattern(TextPattern.Pattern, out patternObject))
 							{
-								TextPattern textpattern = (TextPattern)Patternobj;
+								TextPattern textpattern = (TextPattern)patternObject;
 								TextPatternRange range = textpattern.RangeFromPoint(new System.Windows.Point(pt.X, pt.Y));
 								if (range != null)
 								{
@@ -364,11 +364,11 @@ namespace AddinCommonLibrary
 									}
 
 									// -1 asks for the whole range with no length limit.
-									str = range.GetText(-1);
+									touchText = range.GetText(-1);
 								}
 							}
 						}
-						if (str.Length > 0)
+						if (touchText.Length > 0)
 							success = true;
 					}
 				}
@@ -376,21 +376,21 @@ namespace AddinCommonLibrary
 				if (success)
 				{
 					// Sentence의 마지막 행에 <|>가 있으면 제거한다.
-					if (str.EndsWith("\u000B"))
-							str = str.Substring(0, str.Length - 1);
-					// pastSTR stops identical text from being sent again, whichever path produced
+					if (touchText.EndsWith("\u000B"))
+							touchText = touchText.Substring(0, touchText.Length - 1);
+					// m_lastSentText stops identical text from being sent again, whichever path produced
 					// it.
-					if (str != pastSTR)
+					if (touchText != m_lastSentText)
 					{
-						pastSTR = str;
+						m_lastSentText = touchText;
 						switch (m_watchCommand)
 						{
 							case WATCHCOMMAND.TRANSLATE:
-								TranslateTouchCommand(str);
+								TranslateTouchCommand(touchText);
 								break;
 
 							case WATCHCOMMAND.LOOKUP:
-								LookupTouchCommand(str);
+								LookupTouchCommand(touchText);
 								break;
 						}
 					}
@@ -406,9 +406,8 @@ namespace AddinCommonLibrary
 		{
 			// Only the first process with this name is used. The name must be given without
 			// ".exe", for example "EXCEL".
-			Process[] MSWORD = Process.GetProcessesByName(programname);
-			AutomationElement root = AutomationElement.FromHandle(MSWORD[0].MainWindowHandle);
-			return root;
+			Process[] processes = Process.GetProcessesByName(programname);
+			return AutomationElement.FromHandle(processes[0].MainWindowHandle);
 		}
 
 		// タッチで翻訳させる
@@ -447,7 +446,7 @@ namespace AddinCommonLibrary
 		/// </summary>
 		public void ShowWatchForm(int command, string currentprogram)
 		{
-			currentname = currentprogram;
+			currentProgramName = currentprogram;
 			if (command == 1)
 			{
 				m_watchCommand = WATCHCOMMAND.TRANSLATE;
@@ -600,7 +599,7 @@ namespace AddinCommonLibrary
 			// クリックで処理
 			switch (command)
 			{
-				case 0:		// タッチ訳読み
+				case (int)WATCHCOMMAND.TRANSLATE:		// タッチ訳読み
 					if (fTouchTranslationForm != null && fTouchTranslationForm.Visible)
 					{
 						success = true;
@@ -608,7 +607,7 @@ namespace AddinCommonLibrary
 					}
 					break;
 
-				case 1:		// タッチ辞書引き
+				case (int)WATCHCOMMAND.LOOKUP:		// タッチ辞書引き
 					{
 						if (fTouchLookupForm != null && fTouchLookupForm.Visible)
 						{
@@ -707,13 +706,13 @@ namespace AddinCommonLibrary
 					}
 					fEnginePairsUI = Array.CreateInstance(typeof(string),
 						fEnginePairs.Length);
-					foreach (string strLang in fEnginePairs)
+					foreach (string strPair in fEnginePairs)
 					{
 						fEnginePairsUI.SetValue
 							(
 								fXlateHelper.GetUILanguagePair
 									(
-										strLang, LVXHELPERLib.UILANGUAGESHORTCUT
+										strPair, LVXHELPERLib.UILANGUAGESHORTCUT
 											.UILANGUAGE_SHORTCUT_FALSE),
 										k
 							);
@@ -805,12 +804,12 @@ namespace AddinCommonLibrary
 					if (fXlateHelper.IsEngineAvailable(fEnginePair) == 0)
 					{
 						// 翻訳エンジン組み合わせでループ
-						foreach (string strLang in fEnginePairs)
+						foreach (string strPair in fEnginePairs)
 						{
 							// 利用可能な組み合わせであれば
-							if (fXlateHelper.IsEngineAvailable(strLang) != 0)
+							if (fXlateHelper.IsEngineAvailable(strPair) != 0)
 							{
-								fEnginePair = strLang;
+								fEnginePair = strPair;
 								EnginePairToSourceTarget();
 								break;
 							}
@@ -908,10 +907,10 @@ namespace AddinCommonLibrary
 							key, Microsoft.Win32.RegistryKeyPermissionCheck
 								.ReadWriteSubTree
 						);
-				fEnginePair = (string)reg.GetValue(fEngiePairName, fEnginePair);
-				fSourceLanguage = (string)reg.GetValue(fEngieSourceName, fSourceLanguage);
-				fTargetLanguage = (string)reg.GetValue(fEngieTargetName, fTargetLanguage);
-				fEngineStyle = (string)reg.GetValue(fEngieStyleName, fEngineStyle);
+				fEnginePair = (string)reg.GetValue(fEnginePairName, fEnginePair);
+				fSourceLanguage = (string)reg.GetValue(fEngineSourceName, fSourceLanguage);
+				fTargetLanguage = (string)reg.GetValue(fEngineTargetName, fTargetLanguage);
+				fEngineStyle = (string)reg.GetValue(fEngineStyleName, fEngineStyle);
 				reg.Close();
 			}
 			catch
@@ -941,10 +940,10 @@ namespace AddinCommonLibrary
 								.ReadWriteSubTree
 						);
 				// 現在の状態をレジストリに書き込む
-				reg.SetValue(fEngiePairName, fEnginePair);
-				reg.SetValue(fEngieSourceName, fSourceLanguage);
-				reg.SetValue(fEngieTargetName, fTargetLanguage);
-				reg.SetValue(fEngieStyleName, fEngineStyle);
+				reg.SetValue(fEnginePairName, fEnginePair);
+				reg.SetValue(fEngineSourceName, fSourceLanguage);
+				reg.SetValue(fEngineTargetName, fTargetLanguage);
+				reg.SetValue(fEngineStyleName, fEngineStyle);
 				reg.Close();
 			}
 			catch
@@ -1182,8 +1181,8 @@ namespace AddinCommonLibrary
 				// If the current pair is not in the list, the index is -1. GetValue then throws,
 				// and false is returned.
 				int index = Array.IndexOf(fEnginePairs, fEnginePair);
-				string strCancel = (string)fEnginePairsUI.GetValue(index);
-				fVBAHelper.ShowCancelDialog(strCancel);
+				string strCaption = (string)fEnginePairsUI.GetValue(index);
+				fVBAHelper.ShowCancelDialog(strCaption);
 			}
 			catch
 			{
