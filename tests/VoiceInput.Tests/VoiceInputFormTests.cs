@@ -11,7 +11,7 @@ using Xunit;
 
 namespace VoiceInput.Tests
 {
-	/// <summary>J20: the voice input window, opened by the engine's launcher as the suite opens it.</summary>
+	/// <summary>The voice input window, opened by the engine's launcher as the suite opens it.</summary>
 	public class VoiceInputFormTests : IDisposable
 	{
 		const string HelpKey = @"SOFTWARE\DalleTia_Corp\KoryaV19";
