@@ -1,6 +1,6 @@
 Option Explicit On
 Imports System.Windows.Forms   ' Add Windows Forms namespace.
-Imports Translation = Microsoft.Office.Interop.Word
+Imports Word = Microsoft.Office.Interop.Word
 Imports Outlook = Microsoft.Office.Interop.Outlook
 Imports Office = Microsoft.Office.Core
 Imports VBA = Microsoft.Vbe.Interop
@@ -381,7 +381,7 @@ Partial Public Class ThisAddIn
 
         Dim MyItem As Outlook.Inspector
         Dim Mail As Object
-        Dim myWordApp As Translation.Application
+        Dim myWordApp As Word.Application
 
         Dim mySel As Outlook.Selection
         mySel = Application.ActiveExplorer.Selection
@@ -432,7 +432,7 @@ Partial Public Class ThisAddIn
             Return strSelText
         End If
 
-        Dim MyNewApp As Translation.Application
+        Dim MyNewApp As Word.Application
         MyNewApp = Application.ActiveInspector.WordEditor.Application
 
         If MyNewApp.Selection.Text.Length = 0 Then
@@ -782,7 +782,7 @@ Partial Public Class ThisAddIn
         ' overwrite mode or follows it in insert mode.
         m_myTransRange.Select()
 
-        Dim myChar As Translation.Range
+        Dim myChar As Word.Range
         Dim strDefaultFontName As String
 
         AddinLib.GetSharedFontName(m_strSrcFont, m_strDstFont)
@@ -807,7 +807,7 @@ Partial Public Class ThisAddIn
         ' to the typed text; the previous font name is restored afterwards.
         If m_bInsert = True Then
             ' Insert mode.
-            m_wdSelection.Collapse(Translation.WdCollapseDirection.wdCollapseEnd)
+            m_wdSelection.Collapse(Word.WdCollapseDirection.wdCollapseEnd)
             m_wdSelection.Font.Name = m_strDstFont
             m_wdSelection.TypeText(vbVerticalTab & strDstLine)
             m_wdSelection.Font.Name = strDefaultFontName
@@ -826,7 +826,7 @@ ErrorManage:
         ' font changes.
         If m_bInsert = True Then
             ' Insert mode.
-            m_wdSelection.Collapse(Translation.WdCollapseDirection.wdCollapseEnd)
+            m_wdSelection.Collapse(Word.WdCollapseDirection.wdCollapseEnd)
             m_wdSelection.TypeText(vbVerticalTab & strDstLine)
         Else
             m_wdSelection.TypeText(strDstLine)
@@ -836,7 +836,7 @@ ErrorManage:
 
     End Function
 
-    Private Function EntryTransBlock(ByVal myChar As Translation.Range) As Long
+    Private Function EntryTransBlock(ByVal myChar As Word.Range) As Long
 
         ' Lets pending window messages run between characters, so the cancel dialog stays
         ' responsive during long selections. fAppBase must be set first, which
@@ -900,14 +900,14 @@ ErrorManage:
 
     End Function
 
-    Private Function TranslateSentences(ByVal SelectRange As Translation.Range) As Long
+    Private Function TranslateSentences(ByVal SelectRange As Word.Range) As Long
 
         On Error GoTo ErrorManage
 
-        Dim myChar As Translation.Range
+        Dim myChar As Word.Range
         Dim lRet As Long = 1
 
-        Dim myParagraph As Translation.Range
+        Dim myParagraph As Word.Range
         myParagraph = SelectRange
 
         InitTransBlock()
@@ -925,7 +925,7 @@ ErrorManage:
                 ' The start moves past the character before that character is entered. myChar
                 ' keeps its own one-character range while myParagraph shrinks by one on each pass,
                 ' and the loop ends when the range is empty.
-                myParagraph.MoveStart(Translation.WdUnits.wdCharacter, 1)
+                myParagraph.MoveStart(Word.WdUnits.wdCharacter, 1)
             End If
             lRet = EntryTransBlock(myChar)
             ' A block result of zero or less stops the walk, and the last block is then not
@@ -951,8 +951,8 @@ ErrorManage:
         On Error Resume Next
 
         Dim TransStatus As Long
-        Dim myWordApp As Translation.Application
-        Dim mySelRange As Translation.Range
+        Dim myWordApp As Word.Application
+        Dim mySelRange As Word.Range
 
         TranslationInpector = False
         ' m_bInsert and m_wdSelection are read by NormalTranslate, so they must be set before any
@@ -975,8 +975,8 @@ ErrorManage:
 
         ' Only a normal text selection is translated. Other selection types skip translation but
         ' still return True once the dialog is hidden.
-        If myWordApp.Selection.Type = Translation.WdSelectionType.wdSelectionNormal Then
-            Dim myTextRange As Translation.Range
+        If myWordApp.Selection.Type = Word.WdSelectionType.wdSelectionNormal Then
+            Dim myTextRange As Word.Range
             myTextRange = myWordApp.Selection.Range
             TransStatus = TranslateSentences(myTextRange)
         End If
@@ -1013,7 +1013,7 @@ ErrorManage:
 
         Dim MyItem As Outlook.Inspector
         Dim Mail As Object
-        Dim myWordApp As Translation.Application
+        Dim myWordApp As Word.Application
 
         ' For anything but a note, text selected in the item's Word editor takes precedence over
         ' the whole body. No selection, or a bare caret (Start = End), falls back to Body; notes
