@@ -328,10 +328,10 @@ Partial Public Class OutlookRibbon
     End Function
 
     Private Function IsExplorerOpen_InToolbar() As Boolean
-        Dim currApp As Microsoft.Office.Interop.Outlook.Explorer
+        Dim currExplorer As Microsoft.Office.Interop.Outlook.Explorer
         Dim selItem As Microsoft.Office.Interop.Outlook.Selection
-        currApp = fThisAddin.Application.ActiveExplorer
-        If currApp Is Nothing Then Return False
+        currExplorer = fThisAddin.Application.ActiveExplorer
+        If currExplorer Is Nothing Then Return False
         ' Set to True first, so the function reports success unless the selection check below
         ' clears it.
         IsExplorerOpen_InToolbar = True
@@ -350,9 +350,9 @@ Partial Public Class OutlookRibbon
     End Function
 
     Private Function IsDocumentOpen_InToolbar() As Boolean
-        Dim mItem As Microsoft.Office.Interop.Outlook.Explorer
-        mItem = fThisAddin.Application.ActiveExplorer
-        If mItem Is Nothing Then
+        Dim currExplorer As Microsoft.Office.Interop.Outlook.Explorer
+        currExplorer = fThisAddin.Application.ActiveExplorer
+        If currExplorer Is Nothing Then
             Return False
         Else
             Return True

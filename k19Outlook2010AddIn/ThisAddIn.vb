@@ -48,10 +48,10 @@ Partial Public Class ThisAddIn
         Dim app As Outlook.Application = Globals.ThisAddIn.Application
         ' The version string begins with the major number, so "12.0" gives 12. Only that case
         ' (Outlook 2007) gets the command-bar toolbar and the watch timer.
-        Dim categories() As String = app.Version.Split(New [Char]() {"."c})
-        Dim nVuNo As Integer
-        nVuNo = Integer.Parse(categories(0))
-        If nVuNo = 12 Then
+        Dim versionParts() As String = app.Version.Split(New [Char]() {"."c})
+        Dim nVerNo As Integer
+        nVerNo = Integer.Parse(versionParts(0))
+        If nVerNo = 12 Then
             Is2007 = True
             ' The timer ticks every 1000 ms but is not started here; SetWatch enables it.
             timer = New System.Windows.Forms.Timer()
@@ -379,7 +379,7 @@ Partial Public Class ThisAddIn
 
         Dim strSelText As String = ""
 
-        Dim MyItem As Outlook.Inspector
+        Dim myInspector As Outlook.Inspector
         Dim Mail As Object
         Dim myWordApp As Word.Application
 
@@ -399,9 +399,9 @@ Partial Public Class ThisAddIn
         End If
 
         Mail = mySel.Item(1)
-        MyItem = Mail.GetInspector
+        myInspector = Mail.GetInspector
 
-        myWordApp = MyItem.WordEditor.Application
+        myWordApp = myInspector.WordEditor.Application
 
         If myWordApp.Selection.Text Is Nothing Then
             strSelText = ""
@@ -1011,7 +1011,7 @@ ErrorManage:
             nLaunch = 1
         End If
 
-        Dim MyItem As Outlook.Inspector
+        Dim myInspector As Outlook.Inspector
         Dim Mail As Object
         Dim myWordApp As Word.Application
 
@@ -1020,8 +1020,8 @@ ErrorManage:
         ' always use Body.
         If itemSource.Class <> Outlook.OlObjectClass.olNote Then
             Mail = itemSource
-            MyItem = Mail.GetInspector
-            myWordApp = MyItem.WordEditor.Application
+            myInspector = Mail.GetInspector
+            myWordApp = myInspector.WordEditor.Application
             If myWordApp.Selection Is Nothing Then
                 strTempBody = itemSource.Body
             Else
@@ -1072,7 +1072,7 @@ ErrorManage:
             ' The source item is never changed. The translation is written into a copy, which is
             ' saved and then shown.
             newItem = itemSource.Copy
-            Dim nFSSU As Integer
+            Dim nToPos As Integer
             ' Notes take no subject prefix; only their body is set.
             If itemSource.Class = Outlook.OlObjectClass.olNote Then
                 If bBoth = True Then
@@ -1088,11 +1088,11 @@ ErrorManage:
                     ' name. For "Src to Dst", InStr returns 4 and Mid at 8 gives "D", so the
                     ' subject becomes "[D]" plus the trimmed original. If " to " is absent, InStr
                     ' returns 0 and the fourth character of the name is used.
-                    nFSSU = InStr(1, AddinLib_InToolbar.CurrentEnginePair, " to ", CompareMethod.Text)
-                    newItem.Subject = "[" & Mid(AddinLib_InToolbar.CurrentEnginePair, nFSSU + 4, 1) & "]" & Trim(itemSource.Subject)
+                    nToPos = InStr(1, AddinLib_InToolbar.CurrentEnginePair, " to ", CompareMethod.Text)
+                    newItem.Subject = "[" & Mid(AddinLib_InToolbar.CurrentEnginePair, nToPos + 4, 1) & "]" & Trim(itemSource.Subject)
                 Else
-                    nFSSU = InStr(1, AddinLib.CurrentEnginePair, " to ", CompareMethod.Text)
-                    newItem.Subject = "[" & Mid(AddinLib.CurrentEnginePair, nFSSU + 4, 1) & "]" & Trim(itemSource.Subject)
+                    nToPos = InStr(1, AddinLib.CurrentEnginePair, " to ", CompareMethod.Text)
+                    newItem.Subject = "[" & Mid(AddinLib.CurrentEnginePair, nToPos + 4, 1) & "]" & Trim(itemSource.Subject)
                 End If
                 If bBoth = True Then
                     newItem.Body = Trim(itemSource.Body) & vbCrLf & vbCrLf & strRtn
@@ -1250,10 +1250,10 @@ ErrorResume:
         Return AddinLib.LaunchTranslationViewer(strSelText)
     End Function
 
-    Public Function LaunchTranslationViewer2(ByVal int As Integer) As Boolean
+    Public Function LaunchTranslationViewer2(ByVal nLaunch As Integer) As Boolean
         Dim strSelText As String
         strSelText = GetSelectedText()
-        Return AddinLib.LaunchTranslationViewer2(strSelText, int)
+        Return AddinLib.LaunchTranslationViewer2(strSelText, nLaunch)
     End Function
 
     ' Call AddinLib.LaunchDictionaryViewer.
