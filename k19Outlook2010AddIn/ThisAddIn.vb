@@ -33,7 +33,7 @@ Partial Public Class ThisAddIn
     ' Define button.
     Dim WithEvents g_BtnTransOver As Office.CommandBarButton
     Dim WithEvents g_BtnTransInsert As Office.CommandBarButton
-    Dim WithEvents g_BtnTransViewer As Office.CommandBarButton
+    Dim WithEvents g_BtnSendToTA As Office.CommandBarButton
     Dim WithEvents g_BtnDictViewer As Office.CommandBarButton
     Dim WithEvents g_BtnSrchTrans As Office.CommandBarButton
     Dim WithEvents g_BtnAgentSpeech As Office.CommandBarButton
@@ -203,9 +203,9 @@ Partial Public Class ThisAddIn
             .Enabled = IsEngineEnable
         End With
 
-        ' TransViewer
-        g_BtnTransViewer = CType(g_CommandBar.Controls.Add(atr.ControlTypes(6), , atr.ControlKeys(6), , True), Office.CommandBarButton)
-        With g_BtnTransViewer
+        ' SendToTA
+        g_BtnSendToTA = CType(g_CommandBar.Controls.Add(atr.ControlTypes(6), , atr.ControlKeys(6), , True), Office.CommandBarButton)
+        With g_BtnSendToTA
             .Caption = atr.ControlCaptions(6)
             .Tag = atr.ControlKeys(6)
             .Style = CInt(atr.ControlStyles(6))
@@ -654,7 +654,7 @@ Partial Public Class ThisAddIn
         If IsEngineEnable <> enabled Then
             g_BtnTransOver.Enabled = enabled
             g_BtnTransInsert.Enabled = enabled
-            g_BtnTransViewer.Enabled = enabled
+            g_BtnSendToTA.Enabled = enabled
             g_BtnDictViewer.Enabled = enabled
             g_BtnStyleManager.Enabled = enabled
 
@@ -1366,8 +1366,8 @@ ErrorResume:
 
     End Sub
 
-    ' Click TransViewer Button.
-    Private Sub g_BtnTransViewer_Click(ByVal Ctrl As Office.CommandBarButton, ByRef CancelDefault As Boolean) Handles g_BtnTransViewer.Click
+    ' Click SendToTA Button.
+    Private Sub g_BtnSendToTA_Click(ByVal Ctrl As Office.CommandBarButton, ByRef CancelDefault As Boolean) Handles g_BtnSendToTA.Click
 
         Dim strSelText As String
         strSelText = GetSelectedText_InToolbar(ERROR_NO_SELITEM, ERROR_NOT_ITEMS, ERROR_NOT_TRANS_ITEM)
