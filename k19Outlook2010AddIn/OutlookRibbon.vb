@@ -214,8 +214,7 @@ Partial Public Class OutlookRibbon
     Public Function GetSelectEngineItemID(ByVal control As Office.IRibbonControl, ByVal index As Integer) As String
         ' Item IDs must be unique inside the dropdown, so the index is padded to two digits. For
         ' example, index 3 gives "K19_Engie03".
-        Dim id As String = fEngiePairItemID + index.ToString("d2")
-        Return id
+        Return fEngiePairItemID + index.ToString("d2")
     End Function
 
     Public Function GetSelectEngineItemLabel(ByVal control As Office.IRibbonControl, ByVal index As Integer) As String
@@ -235,8 +234,7 @@ Partial Public Class OutlookRibbon
     End Function
 
     Public Function GetSelectSourceItemID(ByVal control As Office.IRibbonControl, ByVal index As Integer) As String
-        Dim id As String = fEngieSourceItemID + index.ToString("d2")
-        Return id
+        Return fEngieSourceItemID + index.ToString("d2")
     End Function
 
     Public Function GetSelectSourceItemLabel(ByVal control As Office.IRibbonControl, ByVal index As Integer) As String
@@ -256,8 +254,7 @@ Partial Public Class OutlookRibbon
     End Function
 
     Public Function GetSelectTargetItemID(ByVal control As Office.IRibbonControl, ByVal index As Integer) As String
-        Dim id As String = fEngieTargetItemID + index.ToString("d2")
-        Return id
+        Return fEngieTargetItemID + index.ToString("d2")
     End Function
 
     Public Function GetSelectTargetItemLabel(ByVal control As Office.IRibbonControl, ByVal index As Integer) As String
@@ -280,8 +277,7 @@ Partial Public Class OutlookRibbon
     End Function
 
     Public Function GetEngineStyleItemID(ByVal control As Office.IRibbonControl, ByVal index As Integer) As String
-        Dim id As String = fEngieStyleItemID + index.ToString("d2")
-        Return id
+        Return fEngieStyleItemID + index.ToString("d2")
     End Function
 
     Public Function GetEngineStyleItemLabel(ByVal control As Office.IRibbonControl, ByVal index As Integer) As String

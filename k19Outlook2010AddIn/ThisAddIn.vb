@@ -1214,9 +1214,7 @@ ErrorResume:
     End Sub
 
     Public Function ExsitWatchForm(ByVal command As Integer) As Boolean
-        Dim rtn As Boolean = False
-        rtn = AddinLib.ExsitWatchForm(command)
-        Return rtn
+        Return AddinLib.ExsitWatchForm(command)
     End Function
 
     Public Sub MyClock(ByVal sender As Object, ByVal e As System.EventArgs)
