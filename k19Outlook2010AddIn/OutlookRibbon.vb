@@ -200,7 +200,7 @@ Partial Public Class OutlookRibbon
     End Sub
 
     Public Function getImages(ByVal imageName As String) As stdole.IPictureDisp
-        Return PictureConverter.ResourcePictureDisp((imageName))
+        Return PictureConverter.ResourcePictureDisp(imageName)
     End Function
 #Region "エンジン/辞書関連"
     Public Function GetSelectEngineCount(ByVal control As Office.IRibbonControl) As Integer

@@ -133,8 +133,8 @@ Partial Public Class ThisAddIn
             With g_ComboSource
                 .Caption = atr.ControlCaptions(1)
                 .Tag = atr.ControlKeys(1)
-                .Style = CInt(atr.ControlStyles(1))
-                .Parameter = CStr(atr.ControlParams(1))
+                .Style = atr.ControlStyles(1)
+                .Parameter = atr.ControlParams(1)
                 .BeginGroup = atr.ControlBeginGroups(1)
                 .Width = 120 / nFontSize
                 .DropDownWidth = 120
@@ -144,8 +144,8 @@ Partial Public Class ThisAddIn
             With g_ComboTarget
                 .Caption = atr.ControlCaptions(2)
                 .Tag = atr.ControlKeys(2)
-                .Style = CInt(atr.ControlStyles(2))
-                .Parameter = CStr(atr.ControlParams(2))
+                .Style = atr.ControlStyles(2)
+                .Parameter = atr.ControlParams(2)
                 .BeginGroup = atr.ControlBeginGroups(2)
                 .Width = 120 / nFontSize
                 .DropDownWidth = 120
@@ -157,8 +157,8 @@ Partial Public Class ThisAddIn
             With g_ComboEngine
                 .Caption = atr.ControlCaptions(0)
                 .Tag = atr.ControlKeys(0)
-                .Style = CInt(atr.ControlStyles(0))
-                .Parameter = CStr(atr.ControlParams(0))
+                .Style = atr.ControlStyles(0)
+                .Parameter = atr.ControlParams(0)
                 .BeginGroup = atr.ControlBeginGroups(0)
                 .Width = 140 / nFontSize
                 .DropDownWidth = 140
@@ -171,8 +171,8 @@ Partial Public Class ThisAddIn
             ' style
             .Caption = atr.ControlCaptions(3)
             .Tag = atr.ControlKeys(3)
-            .Style = CInt(atr.ControlStyles(3))
-            .Parameter = CStr(atr.ControlParams(3))
+            .Style = atr.ControlStyles(3)
+            .Parameter = atr.ControlParams(3)
             .BeginGroup = atr.ControlBeginGroups(3)
             .Width = 140 / nFontSize
             .DropDownWidth = 140
@@ -184,8 +184,8 @@ Partial Public Class ThisAddIn
         With g_BtnTransOver
             .Caption = atr.ControlCaptions(4)
             .Tag = atr.ControlKeys(4)
-            .Style = CInt(atr.ControlStyles(4))
-            .Parameter = CStr(atr.ControlParams(4))
+            .Style = atr.ControlStyles(4)
+            .Parameter = atr.ControlParams(4)
             .BeginGroup = atr.ControlBeginGroups(4)
             .Picture = PictureConverter.ResourcePictureDisp("TransOver")
             .Enabled = IsEngineEnable
@@ -196,8 +196,8 @@ Partial Public Class ThisAddIn
         With g_BtnTransInsert
             .Caption = atr.ControlCaptions(5)
             .Tag = atr.ControlKeys(5)
-            .Style = CInt(atr.ControlStyles(5))
-            .Parameter = CStr(atr.ControlParams(5))
+            .Style = atr.ControlStyles(5)
+            .Parameter = atr.ControlParams(5)
             .BeginGroup = atr.ControlBeginGroups(5)
             .Picture = PictureConverter.ResourcePictureDisp("TransInsert")
             .Enabled = IsEngineEnable
@@ -208,8 +208,8 @@ Partial Public Class ThisAddIn
         With g_BtnSendToTA
             .Caption = atr.ControlCaptions(6)
             .Tag = atr.ControlKeys(6)
-            .Style = CInt(atr.ControlStyles(6))
-            .Parameter = CStr(atr.ControlParams(6))
+            .Style = atr.ControlStyles(6)
+            .Parameter = atr.ControlParams(6)
             .BeginGroup = atr.ControlBeginGroups(6)
             .Picture = PictureConverter.ResourcePictureDisp("SendToTA")
             .Enabled = IsEngineEnable
@@ -220,8 +220,8 @@ Partial Public Class ThisAddIn
         With g_BtnDictViewer
             .Caption = atr.ControlCaptions(7)
             .Tag = atr.ControlKeys(7)
-            .Style = CInt(atr.ControlStyles(7))
-            .Parameter = CStr(atr.ControlParams(7))
+            .Style = atr.ControlStyles(7)
+            .Parameter = atr.ControlParams(7)
             .BeginGroup = atr.ControlBeginGroups(7)
             .Picture = PictureConverter.ResourcePictureDisp("DictionaryViewer")
             .Enabled = IsEngineEnable
@@ -232,8 +232,8 @@ Partial Public Class ThisAddIn
         With g_BtnAgentSpeech
             .Caption = atr.ControlCaptions(9)
             .Tag = atr.ControlKeys(9)
-            .Style = CInt(atr.ControlStyles(9))
-            .Parameter = CStr(atr.ControlParams(9))
+            .Style = atr.ControlStyles(9)
+            .Parameter = atr.ControlParams(9)
             .BeginGroup = atr.ControlBeginGroups(9)
             .Picture = PictureConverter.ResourcePictureDisp("AddinSpeech")
             ' Speech is enabled by its own check rather than by engine availability.
@@ -246,8 +246,8 @@ Partial Public Class ThisAddIn
         With g_BtnStyleManager
             .Caption = atr.ControlCaptions(10)
             .Tag = atr.ControlKeys(10)
-            .Style = CInt(atr.ControlStyles(10))
-            .Parameter = CStr(atr.ControlParams(10))
+            .Style = atr.ControlStyles(10)
+            .Parameter = atr.ControlParams(10)
             .BeginGroup = atr.ControlBeginGroups(10)
             .Picture = PictureConverter.ResourcePictureDisp("StyleManager")
             .Enabled = IsEngineEnable
@@ -258,8 +258,8 @@ Partial Public Class ThisAddIn
         With g_BtnAddinHelp
             .Caption = atr.ControlCaptions(11)
             .Tag = atr.ControlKeys(11)
-            .Style = CInt(atr.ControlStyles(11))
-            .Parameter = CStr(atr.ControlParams(11))
+            .Style = atr.ControlStyles(11)
+            .Parameter = atr.ControlParams(11)
             .BeginGroup = atr.ControlBeginGroups(11)
             .Picture = PictureConverter.ResourcePictureDisp("AddinHelp")
         End With
@@ -276,12 +276,12 @@ Partial Public Class ThisAddIn
             For Index = 1 To GetEngineSourceCount_InToolbar()
                 ' The suffixes are the Japanese particles for "from" and "to". Combo positions are
                 ' 1-based while the library's indexes are 0-based, hence Index - 1.
-                CType(g_ComboSource, Office._CommandBarComboBox).AddItem(GetEngineSourceName_InToolbar(Index - 1) & "から", Index)
+                g_ComboSource.AddItem(GetEngineSourceName_InToolbar(Index - 1) & "から", Index)
             Next
 
             ' Add engines target items.
             For Index = 1 To GetEngineTargetCount_InToolbar()
-                CType(g_ComboTarget, Office._CommandBarComboBox).AddItem(GetEngineTargetName_InToolbar(Index - 1) & "へ", Index)
+                g_ComboTarget.AddItem(GetEngineTargetName_InToolbar(Index - 1) & "へ", Index)
             Next
 
             ' select last engine.
@@ -289,9 +289,9 @@ Partial Public Class ThisAddIn
             g_ComboTarget.ListIndex = GetSelectedEngineTarget_InToolbar() + 1
         Else
             ' Add engines enginepair items.
-            CType(g_ComboEngine, Office._CommandBarComboBox).AddItem(GetEnginePairName_InToolbar(0), 1)
+            g_ComboEngine.AddItem(GetEnginePairName_InToolbar(0), 1)
             If Enginepaircount > 1 Then
-                CType(g_ComboEngine, Office._CommandBarComboBox).AddItem(GetEnginePairName_InToolbar(1), 2)
+                g_ComboEngine.AddItem(GetEnginePairName_InToolbar(1), 2)
             End If
             ' select last enginepair.
             g_ComboEngine.ListIndex = GetSelectedEnginePair_InToolbar() + 1
@@ -697,7 +697,7 @@ Partial Public Class ThisAddIn
         Dim nCount As Integer
         nCount = GetEngineStyleCount_InToolbar()
         For Index = 1 To nCount
-            CType(g_ComboStyle, Office._CommandBarComboBox).AddItem(GetEngineStyleName_InToolbar(Index - 1), Index)
+            g_ComboStyle.AddItem(GetEngineStyleName_InToolbar(Index - 1), Index)
         Next
 
         ' With no styles the combo is hidden; otherwise the first style is selected.
