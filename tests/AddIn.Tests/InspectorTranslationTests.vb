@@ -1,14 +1,14 @@
 Imports k19Outlook2010AddIn
 Imports Word = Microsoft.Office.Interop.Word
 
-''' <summary>J4 overwrite and J5 insert on a selection in an open item's editor.</summary>
+''' <summary>Overwrite and insert on a selection in an open item's editor.</summary>
 Public Class InspectorTranslationTests
 
     ' "Hi:" stays outside the selection; "\v" is a line break, "\r" a paragraph mark.
     Private Const Body As String = "Hi:" & vbCr & "hello world" & vbVerticalTab & "good morning" & vbCr & "this is a pen." & vbCr
 
     <Fact>
-    Public Sub J4_Overwrite_TranslatesEachBlockInPlace_AndPutsTheCaretBackAtTheStart()
+    Public Sub Overwrite_TranslatesEachBlockInPlace_AndPutsTheCaretBackAtTheStart()
         OnUi(Sub()
             Reset()
             Dim doc As Word.Document = OpenAndSelect(NewMail("s", Body), 4, Body.Length)
@@ -24,7 +24,7 @@ Public Class InspectorTranslationTests
     End Sub
 
     <Fact>
-    Public Sub J5_Insert_PutsEachTranslationAfterItsBlockBehindALineBreak()
+    Public Sub Insert_PutsEachTranslationAfterItsBlockBehindALineBreak()
         OnUi(Sub()
             Reset()
             Dim doc As Word.Document = OpenAndSelect(NewMail("s", Body), 4, Body.Length)
@@ -39,7 +39,7 @@ Public Class InspectorTranslationTests
     End Sub
 
     <Fact>
-    Public Sub J5_ProtectedDocument_OpensTheViewerWithTheSelection_AndLeavesTheDocument()
+    Public Sub ProtectedDocument_OpensTheViewerWithTheSelection_AndLeavesTheDocument()
         OnUi(Sub()
             Reset()
             Dim doc As Word.Document = OpenAndSelect(NewMail("s", Body), 4, 15)

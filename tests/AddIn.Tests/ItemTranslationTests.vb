@@ -2,7 +2,7 @@ Imports k19Outlook2010AddIn
 Imports Outlook = Microsoft.Office.Interop.Outlook
 Imports Word = Microsoft.Office.Interop.Word
 
-''' <summary>J6: translating the items selected in the explorer.</summary>
+''' <summary>Translating the items selected in the explorer.</summary>
 Public Class ItemTranslationTests
 
     Private Function Added() As List(Of Outlook.OutlookItem)
@@ -12,7 +12,7 @@ Public Class ItemTranslationTests
     End Function
 
     <Fact>
-    Public Sub J6_TranslationOnly_SavesACopyWithTheSubjectMarked_AndANoteWithoutSubject()
+    Public Sub TranslationOnly_SavesACopyWithTheSubjectMarked_AndANoteWithoutSubject()
         OnUi(Sub()
             Reset()
             Dim mail As Outlook.MailItem = NewMail("  Greeting  ", "hello world")
@@ -41,7 +41,7 @@ Public Class ItemTranslationTests
     End Sub
 
     <Fact>
-    Public Sub J6_Both_KeepsTheTrimmedOriginal_ABlankLine_ThenTheTranslation()
+    Public Sub Both_KeepsTheTrimmedOriginal_ABlankLine_ThenTheTranslation()
         OnUi(Sub()
             Reset()
             App.ActiveExplorer().AddToSelection(NewMail("Greeting", " hello world "))
@@ -54,7 +54,7 @@ Public Class ItemTranslationTests
     End Sub
 
     <Fact>
-    Public Sub J6_OneUnsupportedItem_StopsTheBatchWithItsMessage()
+    Public Sub OneUnsupportedItem_StopsTheBatchWithItsMessage()
         OnUi(Sub()
             Reset()
             App.ActiveExplorer().AddToSelection(NewMail("Greeting", "hello world"))
@@ -74,7 +74,7 @@ Public Class ItemTranslationTests
     End Sub
 
     <Fact>
-    Public Sub J6_ASelectionInsideTheItem_GoesToTheViewerInsteadOfACopy()
+    Public Sub ASelectionInsideTheItem_GoesToTheViewerInsteadOfACopy()
         OnUi(Sub()
             Reset()
             Dim mail As Outlook.MailItem = NewMail("Greeting", "good morning world")

@@ -3,7 +3,7 @@ Imports k19Outlook2010AddIn
 Imports Outlook = Microsoft.Office.Interop.Outlook
 Imports Word = Microsoft.Office.Interop.Word
 
-''' <summary>J7-J13: the ribbon's commands reach their programs with the selected text.</summary>
+''' <summary>The ribbon's commands reach their programs with the selected text.</summary>
 Public Class LaunchTests
 
     Private Const Pair As String = "English to Japanese"
@@ -24,7 +24,7 @@ Public Class LaunchTests
     End Function
 
     <Fact>
-    Public Sub J7_SendToTA_FromTheInspector_SendsTheSelection()
+    Public Sub SendToTA_FromTheInspector_SendsTheSelection()
         OnUi(Sub()
             Reset()
             SelectInInspector("hello world")
@@ -41,7 +41,7 @@ Public Class LaunchTests
     End Sub
 
     <Fact>
-    Public Sub J7_SendToTA_FromTheExplorer_SendsTheItemsBody()
+    Public Sub SendToTA_FromTheExplorer_SendsTheItemsBody()
         OnUi(Sub()
             Reset()
             App.ActiveExplorer().AddToSelection(NewMail("s", "good morning"))
@@ -53,7 +53,7 @@ Public Class LaunchTests
     End Sub
 
     <Fact>
-    Public Sub J7_J9_FromTheExplorer_AnAppointmentsSelectionIsSentAndLookedUp()
+    Public Sub FromTheExplorer_AnAppointmentsSelectionIsSentAndLookedUp()
         OnUi(Sub()
             Reset()
             Dim appointment As New Outlook.OutlookItem(App, Outlook.OlObjectClass.olAppointment) With {.Subject = "Greeting", .Body = "hello world now"}
@@ -71,7 +71,7 @@ Public Class LaunchTests
     End Sub
 
     <Fact>
-    Public Sub J8_TranslationViewer_ShowsTheSelection()
+    Public Sub TranslationViewer_ShowsTheSelection()
         OnUi(Sub()
             Reset()
             SelectInInspector("this is a book")
@@ -83,7 +83,7 @@ Public Class LaunchTests
     End Sub
 
     <Fact>
-    Public Sub J9_DictionaryViewer_LooksUpTheSelection()
+    Public Sub DictionaryViewer_LooksUpTheSelection()
         OnUi(Sub()
             Reset()
             SelectInInspector("machine")
@@ -96,7 +96,7 @@ Public Class LaunchTests
     End Sub
 
     <Fact>
-    Public Sub J10_SearchTranslation_SendsTheSelection()
+    Public Sub SearchTranslation_SendsTheSelection()
         OnUi(Sub()
             Reset()
             SelectInInspector("good morning")
@@ -108,7 +108,7 @@ Public Class LaunchTests
     End Sub
 
     <Fact>
-    Public Sub J11_AddinSpeech_ReadsTheSelectionAloud()
+    Public Sub AddinSpeech_ReadsTheSelectionAloud()
         OnUi(Sub()
             Reset()
             SelectInInspector("hello there")
@@ -121,7 +121,7 @@ Public Class LaunchTests
     End Sub
 
     <Fact>
-    Public Sub J12_StyleManager_AndFontPreferences_OpenWithTheCurrentPair()
+    Public Sub StyleManager_AndFontPreferences_OpenWithTheCurrentPair()
         OnUi(Sub()
             Reset()
 
@@ -134,7 +134,7 @@ Public Class LaunchTests
     End Sub
 
     <Fact>
-    Public Sub J13_Help_AsksTheViewerForTheFileAndTopic()
+    Public Sub Help_AsksTheViewerForTheFileAndTopic()
         OnUi(Sub()
             Reset()
             Dim log As String = Path.GetTempFileName()

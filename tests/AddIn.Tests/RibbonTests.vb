@@ -21,7 +21,7 @@ Public Class IsolatedAddIn
     End Function
 End Class
 
-''' <summary>J2 ribbon XML, J3 engine choices, J14 touch toggles.</summary>
+''' <summary>Ribbon XML, engine choices, touch toggles.</summary>
 Public Class RibbonTests
 
     Private Const Inspector As String = "Microsoft.Outlook.Mail.Read"
@@ -58,7 +58,7 @@ Public Class RibbonTests
     End Function
 
     <Fact>
-    Public Sub J2_Inspector_TwoPairs_SuiteInstalled_BaseWithPairDropDownAndBothGroups()
+    Public Sub Inspector_TwoPairs_SuiteInstalled_BaseWithPairDropDownAndBothGroups()
         Dim xml As XDocument = Isolated(Nothing, True, Inspector)
 
         Dim list As List(Of String) = Ids(xml)
@@ -72,7 +72,7 @@ Public Class RibbonTests
     End Sub
 
     <Fact>
-    Public Sub J2_Explorer_ThreePairs_SuiteMissing_SourceTargetDropDowns_GroupsDropped()
+    Public Sub Explorer_ThreePairs_SuiteMissing_SourceTargetDropDowns_GroupsDropped()
         Dim xml As XDocument = Isolated("engine-data-multi.txt", False, Explorer)
 
         Dim list As List(Of String) = Ids(xml)
@@ -86,7 +86,7 @@ Public Class RibbonTests
     End Sub
 
     <Fact>
-    Public Sub J2_Explorer_SuiteInstalled_TakesTheExplorerGroups()
+    Public Sub Explorer_SuiteInstalled_TakesTheExplorerGroups()
         Dim actionList As List(Of String) = Actions(Isolated(Nothing, True, Explorer))
 
         Assert.Contains("OnSearchTranslation2", actionList)
@@ -94,7 +94,7 @@ Public Class RibbonTests
     End Sub
 
     <Fact>
-    Public Sub J3_PairAndStyle_ChangeTheLibrarysChoice_AndInvalidateOnlyTheStyleList()
+    Public Sub PairAndStyle_ChangeTheLibrarysChoice_AndInvalidateOnlyTheStyleList()
         OnUi(Sub()
             Reset()
             Try
@@ -117,7 +117,7 @@ Public Class RibbonTests
     End Sub
 
     <Fact>
-    Public Sub J3_SourceAndTarget_InvalidateTheButtons_OnlyWhenAvailabilityChanges()
+    Public Sub SourceAndTarget_InvalidateTheButtons_OnlyWhenAvailabilityChanges()
         OnUi(Sub()
             Reset()
             Dim old As String = Environment.GetEnvironmentVariable("LVX_ENGINE_DATA")
@@ -152,7 +152,7 @@ Public Class RibbonTests
     End Sub
 
     <Fact>
-    Public Sub J14_OnWatch_OneModeAtATime_EnabledAndPressedFollow()
+    Public Sub OnWatch_OneModeAtATime_EnabledAndPressedFollow()
         OnUi(Sub()
             Reset()
             Dim trans As RibbonControl = Control("K19_TouchTrans")
@@ -180,7 +180,7 @@ Public Class RibbonTests
     End Sub
 
     <Fact>
-    Public Sub J14_OnTouchTrans_AndOnTouchDict_TurnTheirModeOn()
+    Public Sub OnTouchTrans_AndOnTouchDict_TurnTheirModeOn()
         OnUi(Sub()
             Reset()
             Dim trans As RibbonControl = Control("K19_TouchTrans")

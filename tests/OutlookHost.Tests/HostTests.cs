@@ -43,7 +43,7 @@ namespace OutlookHost.Tests
 
 		static string[] Items(ComboBox list) => list.Items.Cast<object>().Select(o => o.ToString()).ToArray();
 
-		// J1: the add-in loads into the host, its ribbon shows with the items; the pair chosen there is
+		// The add-in loads into the host, its ribbon shows with the items; the pair chosen there is
 		// the one shown after a restart.
 		[Fact]
 		public void RibbonShowsAndTheChosenPairIsBackAfterARestart()
@@ -63,7 +63,7 @@ namespace OutlookHost.Tests
 			Assert.Equal(1, ((ComboBox)fHost.Explorer.Ribbon.Find("K19_SelectEngine")).SelectedIndex);
 		}
 
-		// J3: with more than two pairs, the buttons and the style list follow the source and target
+		// With more than two pairs, the buttons and the style list follow the source and target
 		// once the host refreshes them: disabled for a pair the engine lacks, enabled again for one it has.
 		[Fact]
 		public void UnavailablePairDisablesTheButtons_AnAvailableOneEnablesThemAgain()
@@ -84,7 +84,7 @@ namespace OutlookHost.Tests
 			}
 		}
 
-		// J15: as Outlook 2007 the explorer shows the add-in's toolbar; its pair combo switches the
+		// As Outlook 2007 the explorer shows the add-in's toolbar; its pair combo switches the
 		// toolbar's pair (and style list) and its overwrite button translates the selected item into a new one.
 		[Fact]
 		public void Outlook2007ToolbarSwitchesPairAndTranslatesTheSelectedItem()
@@ -110,7 +110,7 @@ namespace OutlookHost.Tests
 			Assert.Contains(Application.OpenForms.OfType<InspectorForm>(), f => f.Text == "[J]Thank you");
 		}
 
-		// J15: a touch toggle in an item's ribbon turns the hover check on; the host's loop makes its
+		// A touch toggle in an item's ribbon turns the hover check on; the host's loop makes its
 		// timer tick, so the sentence under the pointer goes to the translation viewer.
 		[Fact]
 		public void TouchToggleMakesTheHoverCheckTick()
