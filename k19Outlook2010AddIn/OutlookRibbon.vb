@@ -15,7 +15,7 @@ Partial Public Class OutlookRibbon
     ''' Placeholder tokens in the base ribbon XML. GetCustomUI replaces each one with a fragment, or
     ''' with an empty string to drop that group.
     ''' </summary>
-    Private Const fXmlReplaseString As String = "###SELECT_ENGINE_PAIR###"
+    Private Const fXmlReplaseEnginePair As String = "###SELECT_ENGINE_PAIR###"
     Private Const fXmlReplaseSearchTrans As String = "###SEARCH_TRANS###"
     Private Const fXmlReplaseLVSpeech As String = "###LV_SPEECH###"
 
@@ -28,14 +28,14 @@ Partial Public Class OutlookRibbon
     ''' The names ending in 2 are the variants used for every ribbon ID other than the compose, read
     ''' and RSS ones.
     ''' </summary>
-    Private Const fWordXMLBaseFile As String = "k19Outlook2010AddIn.OutlookRibbon.xml"
-    Private Const fWordXMLBaseFile2 As String = "k19Outlook2010AddIn.OutlookRibbon2.xml"
-    Private Const fWordXMLBIFile As String = "k19Outlook2010AddIn.OutlookEngine_BI.xml"
-    Private Const fWordXMLMLFile As String = "k19Outlook2010AddIn.OutlookEngine_ML.xml"
-    Private Const fWordXMLSTFile As String = "k19Outlook2010AddIn.OutlookSearchTrans.xml"
-    Private Const fWordXMLSTFile2 As String = "k19Outlook2010AddIn.OutlookSearchTrans2.xml"
-    Private Const fWordXMLLSFile As String = "k19Outlook2010AddIn.OutlookLVSpeech.xml"
-    Private Const fWordXMLLSFile2 As String = "k19Outlook2010AddIn.OutlookLVSpeech2.xml"
+    Private Const fOutlookXMLBaseFile As String = "k19Outlook2010AddIn.OutlookRibbon.xml"
+    Private Const fOutlookXMLBaseFile2 As String = "k19Outlook2010AddIn.OutlookRibbon2.xml"
+    Private Const fOutlookXMLBIFile As String = "k19Outlook2010AddIn.OutlookEngine_BI.xml"
+    Private Const fOutlookXMLMLFile As String = "k19Outlook2010AddIn.OutlookEngine_ML.xml"
+    Private Const fOutlookXMLSTFile As String = "k19Outlook2010AddIn.OutlookSearchTrans.xml"
+    Private Const fOutlookXMLSTFile2 As String = "k19Outlook2010AddIn.OutlookSearchTrans2.xml"
+    Private Const fOutlookXMLLSFile As String = "k19Outlook2010AddIn.OutlookLVSpeech.xml"
+    Private Const fOutlookXMLLSFile2 As String = "k19Outlook2010AddIn.OutlookLVSpeech2.xml"
 
 #End Region
 
@@ -141,17 +141,17 @@ Partial Public Class OutlookRibbon
         ' explorer ribbon, gets the second variant, which uses its own search-translation and
         ' speech fragments.
         If ribbonID = "Microsoft.Outlook.Mail.Compose" Or ribbonID = "Microsoft.Outlook.Mail.Read" Or ribbonID = "Microsoft.Outlook.RSS" Then
-            xmlBase = GetResourceText(fWordXMLBaseFile)
-            xmlBI = GetResourceText(fWordXMLBIFile)
-            xmlML = GetResourceText(fWordXMLMLFile)
-            xmlST = GetResourceText(fWordXMLSTFile)
-            xmlLS = GetResourceText(fWordXMLLSFile)
+            xmlBase = GetResourceText(fOutlookXMLBaseFile)
+            xmlBI = GetResourceText(fOutlookXMLBIFile)
+            xmlML = GetResourceText(fOutlookXMLMLFile)
+            xmlST = GetResourceText(fOutlookXMLSTFile)
+            xmlLS = GetResourceText(fOutlookXMLLSFile)
             ' With more than two engine pairs the ML fragment is used, otherwise the BI fragment.
             ' For example, 3 pairs gives ML and 2 pairs gives BI.
             If fThisAddin.GetEnginePairCount > 2 Then
-                xml = xmlBase.Replace(fXmlReplaseString, xmlML)
+                xml = xmlBase.Replace(fXmlReplaseEnginePair, xmlML)
             Else
-                xml = xmlBase.Replace(fXmlReplaseString, xmlBI)
+                xml = xmlBase.Replace(fXmlReplaseEnginePair, xmlBI)
             End If
             ' If the search translator is not registered, the placeholder becomes an empty string.
             ' This removes the group rather than showing a button that cannot start its program.
@@ -166,15 +166,15 @@ Partial Public Class OutlookRibbon
                 xml = xml.Replace(fXmlReplaseLVSpeech, "")
             End If
         Else
-            xmlBase = GetResourceText(fWordXMLBaseFile2)
-            xmlBI = GetResourceText(fWordXMLBIFile)
-            xmlML = GetResourceText(fWordXMLMLFile)
-            xmlST = GetResourceText(fWordXMLSTFile2)
-            xmlLS = GetResourceText(fWordXMLLSFile2)
+            xmlBase = GetResourceText(fOutlookXMLBaseFile2)
+            xmlBI = GetResourceText(fOutlookXMLBIFile)
+            xmlML = GetResourceText(fOutlookXMLMLFile)
+            xmlST = GetResourceText(fOutlookXMLSTFile2)
+            xmlLS = GetResourceText(fOutlookXMLLSFile2)
             If fThisAddin.GetEnginePairCount > 2 Then
-                xml = xmlBase.Replace(fXmlReplaseString, xmlML)
+                xml = xmlBase.Replace(fXmlReplaseEnginePair, xmlML)
             Else
-                xml = xmlBase.Replace(fXmlReplaseString, xmlBI)
+                xml = xmlBase.Replace(fXmlReplaseEnginePair, xmlBI)
             End If
             If Not DalleTia.Interfaces.ProgIdLookup.Find(kProgID_SearchTranslator) Is Nothing Then
                 xml = xml.Replace(fXmlReplaseSearchTrans, xmlST)
