@@ -1,6 +1,6 @@
 Option Explicit On
 Imports System.Windows.Forms   ' Add Windows Forms namespace.
-Imports Translation = Microsoft.Office.Interop.Word
+Imports Word = Microsoft.Office.Interop.Word
 Imports Outlook = Microsoft.Office.Interop.Outlook
 Imports Office = Microsoft.Office.Core
 Imports VBA = Microsoft.Vbe.Interop
@@ -33,7 +33,7 @@ Partial Public Class ThisAddIn
     ' Define button.
     Dim WithEvents g_BtnTransOver As Office.CommandBarButton
     Dim WithEvents g_BtnTransInsert As Office.CommandBarButton
-    Dim WithEvents g_BtnTransViewer As Office.CommandBarButton
+    Dim WithEvents g_BtnSendToTA As Office.CommandBarButton
     Dim WithEvents g_BtnDictViewer As Office.CommandBarButton
     Dim WithEvents g_BtnSrchTrans As Office.CommandBarButton
     Dim WithEvents g_BtnAgentSpeech As Office.CommandBarButton
@@ -48,10 +48,10 @@ Partial Public Class ThisAddIn
         Dim app As Outlook.Application = Globals.ThisAddIn.Application
         ' The version string begins with the major number, so "12.0" gives 12. Only that case
         ' (Outlook 2007) gets the command-bar toolbar and the watch timer.
-        Dim categories() As String = app.Version.Split(New [Char]() {"."c})
-        Dim nVuNo As Integer
-        nVuNo = Integer.Parse(categories(0))
-        If nVuNo = 12 Then
+        Dim versionParts() As String = app.Version.Split(New [Char]() {"."c})
+        Dim nVerNo As Integer
+        nVerNo = Integer.Parse(versionParts(0))
+        If nVerNo = 12 Then
             Is2007 = True
             ' The timer ticks every 1000 ms but is not started here; SetWatch enables it.
             timer = New System.Windows.Forms.Timer()
@@ -133,8 +133,8 @@ Partial Public Class ThisAddIn
             With g_ComboSource
                 .Caption = atr.ControlCaptions(1)
                 .Tag = atr.ControlKeys(1)
-                .Style = CInt(atr.ControlStyles(1))
-                .Parameter = CStr(atr.ControlParams(1))
+                .Style = atr.ControlStyles(1)
+                .Parameter = atr.ControlParams(1)
                 .BeginGroup = atr.ControlBeginGroups(1)
                 .Width = 120 / nFontSize
                 .DropDownWidth = 120
@@ -144,8 +144,8 @@ Partial Public Class ThisAddIn
             With g_ComboTarget
                 .Caption = atr.ControlCaptions(2)
                 .Tag = atr.ControlKeys(2)
-                .Style = CInt(atr.ControlStyles(2))
-                .Parameter = CStr(atr.ControlParams(2))
+                .Style = atr.ControlStyles(2)
+                .Parameter = atr.ControlParams(2)
                 .BeginGroup = atr.ControlBeginGroups(2)
                 .Width = 120 / nFontSize
                 .DropDownWidth = 120
@@ -157,8 +157,8 @@ Partial Public Class ThisAddIn
             With g_ComboEngine
                 .Caption = atr.ControlCaptions(0)
                 .Tag = atr.ControlKeys(0)
-                .Style = CInt(atr.ControlStyles(0))
-                .Parameter = CStr(atr.ControlParams(0))
+                .Style = atr.ControlStyles(0)
+                .Parameter = atr.ControlParams(0)
                 .BeginGroup = atr.ControlBeginGroups(0)
                 .Width = 140 / nFontSize
                 .DropDownWidth = 140
@@ -171,8 +171,8 @@ Partial Public Class ThisAddIn
             ' style
             .Caption = atr.ControlCaptions(3)
             .Tag = atr.ControlKeys(3)
-            .Style = CInt(atr.ControlStyles(3))
-            .Parameter = CStr(atr.ControlParams(3))
+            .Style = atr.ControlStyles(3)
+            .Parameter = atr.ControlParams(3)
             .BeginGroup = atr.ControlBeginGroups(3)
             .Width = 140 / nFontSize
             .DropDownWidth = 140
@@ -184,8 +184,8 @@ Partial Public Class ThisAddIn
         With g_BtnTransOver
             .Caption = atr.ControlCaptions(4)
             .Tag = atr.ControlKeys(4)
-            .Style = CInt(atr.ControlStyles(4))
-            .Parameter = CStr(atr.ControlParams(4))
+            .Style = atr.ControlStyles(4)
+            .Parameter = atr.ControlParams(4)
             .BeginGroup = atr.ControlBeginGroups(4)
             .Picture = PictureConverter.ResourcePictureDisp("TransOver")
             .Enabled = IsEngineEnable
@@ -196,20 +196,20 @@ Partial Public Class ThisAddIn
         With g_BtnTransInsert
             .Caption = atr.ControlCaptions(5)
             .Tag = atr.ControlKeys(5)
-            .Style = CInt(atr.ControlStyles(5))
-            .Parameter = CStr(atr.ControlParams(5))
+            .Style = atr.ControlStyles(5)
+            .Parameter = atr.ControlParams(5)
             .BeginGroup = atr.ControlBeginGroups(5)
             .Picture = PictureConverter.ResourcePictureDisp("TransInsert")
             .Enabled = IsEngineEnable
         End With
 
-        ' TransViewer
-        g_BtnTransViewer = CType(g_CommandBar.Controls.Add(atr.ControlTypes(6), , atr.ControlKeys(6), , True), Office.CommandBarButton)
-        With g_BtnTransViewer
+        ' SendToTA
+        g_BtnSendToTA = CType(g_CommandBar.Controls.Add(atr.ControlTypes(6), , atr.ControlKeys(6), , True), Office.CommandBarButton)
+        With g_BtnSendToTA
             .Caption = atr.ControlCaptions(6)
             .Tag = atr.ControlKeys(6)
-            .Style = CInt(atr.ControlStyles(6))
-            .Parameter = CStr(atr.ControlParams(6))
+            .Style = atr.ControlStyles(6)
+            .Parameter = atr.ControlParams(6)
             .BeginGroup = atr.ControlBeginGroups(6)
             .Picture = PictureConverter.ResourcePictureDisp("SendToTA")
             .Enabled = IsEngineEnable
@@ -220,8 +220,8 @@ Partial Public Class ThisAddIn
         With g_BtnDictViewer
             .Caption = atr.ControlCaptions(7)
             .Tag = atr.ControlKeys(7)
-            .Style = CInt(atr.ControlStyles(7))
-            .Parameter = CStr(atr.ControlParams(7))
+            .Style = atr.ControlStyles(7)
+            .Parameter = atr.ControlParams(7)
             .BeginGroup = atr.ControlBeginGroups(7)
             .Picture = PictureConverter.ResourcePictureDisp("DictionaryViewer")
             .Enabled = IsEngineEnable
@@ -232,8 +232,8 @@ Partial Public Class ThisAddIn
         With g_BtnAgentSpeech
             .Caption = atr.ControlCaptions(9)
             .Tag = atr.ControlKeys(9)
-            .Style = CInt(atr.ControlStyles(9))
-            .Parameter = CStr(atr.ControlParams(9))
+            .Style = atr.ControlStyles(9)
+            .Parameter = atr.ControlParams(9)
             .BeginGroup = atr.ControlBeginGroups(9)
             .Picture = PictureConverter.ResourcePictureDisp("AddinSpeech")
             ' Speech is enabled by its own check rather than by engine availability.
@@ -246,8 +246,8 @@ Partial Public Class ThisAddIn
         With g_BtnStyleManager
             .Caption = atr.ControlCaptions(10)
             .Tag = atr.ControlKeys(10)
-            .Style = CInt(atr.ControlStyles(10))
-            .Parameter = CStr(atr.ControlParams(10))
+            .Style = atr.ControlStyles(10)
+            .Parameter = atr.ControlParams(10)
             .BeginGroup = atr.ControlBeginGroups(10)
             .Picture = PictureConverter.ResourcePictureDisp("StyleManager")
             .Enabled = IsEngineEnable
@@ -258,8 +258,8 @@ Partial Public Class ThisAddIn
         With g_BtnAddinHelp
             .Caption = atr.ControlCaptions(11)
             .Tag = atr.ControlKeys(11)
-            .Style = CInt(atr.ControlStyles(11))
-            .Parameter = CStr(atr.ControlParams(11))
+            .Style = atr.ControlStyles(11)
+            .Parameter = atr.ControlParams(11)
             .BeginGroup = atr.ControlBeginGroups(11)
             .Picture = PictureConverter.ResourcePictureDisp("AddinHelp")
         End With
@@ -276,12 +276,12 @@ Partial Public Class ThisAddIn
             For Index = 1 To GetEngineSourceCount_InToolbar()
                 ' The suffixes are the Japanese particles for "from" and "to". Combo positions are
                 ' 1-based while the library's indexes are 0-based, hence Index - 1.
-                CType(g_ComboSource, Office._CommandBarComboBox).AddItem(GetEngineSourceName_InToolbar(Index - 1) & "から", Index)
+                g_ComboSource.AddItem(GetEngineSourceName_InToolbar(Index - 1) & "から", Index)
             Next
 
             ' Add engines target items.
             For Index = 1 To GetEngineTargetCount_InToolbar()
-                CType(g_ComboTarget, Office._CommandBarComboBox).AddItem(GetEngineTargetName_InToolbar(Index - 1) & "へ", Index)
+                g_ComboTarget.AddItem(GetEngineTargetName_InToolbar(Index - 1) & "へ", Index)
             Next
 
             ' select last engine.
@@ -289,9 +289,9 @@ Partial Public Class ThisAddIn
             g_ComboTarget.ListIndex = GetSelectedEngineTarget_InToolbar() + 1
         Else
             ' Add engines enginepair items.
-            CType(g_ComboEngine, Office._CommandBarComboBox).AddItem(GetEnginePairName_InToolbar(0), 1)
+            g_ComboEngine.AddItem(GetEnginePairName_InToolbar(0), 1)
             If Enginepaircount > 1 Then
-                CType(g_ComboEngine, Office._CommandBarComboBox).AddItem(GetEnginePairName_InToolbar(1), 2)
+                g_ComboEngine.AddItem(GetEnginePairName_InToolbar(1), 2)
             End If
             ' select last enginepair.
             g_ComboEngine.ListIndex = GetSelectedEnginePair_InToolbar() + 1
@@ -379,9 +379,9 @@ Partial Public Class ThisAddIn
 
         Dim strSelText As String = ""
 
-        Dim MyItem As Outlook.Inspector
+        Dim myInspector As Outlook.Inspector
         Dim Mail As Object
-        Dim myWordApp As Translation.Application
+        Dim myWordApp As Word.Application
 
         Dim mySel As Outlook.Selection
         mySel = Application.ActiveExplorer.Selection
@@ -399,9 +399,9 @@ Partial Public Class ThisAddIn
         End If
 
         Mail = mySel.Item(1)
-        MyItem = Mail.GetInspector
+        myInspector = Mail.GetInspector
 
-        myWordApp = MyItem.WordEditor.Application
+        myWordApp = myInspector.WordEditor.Application
 
         If myWordApp.Selection.Text Is Nothing Then
             strSelText = ""
@@ -432,7 +432,7 @@ Partial Public Class ThisAddIn
             Return strSelText
         End If
 
-        Dim MyNewApp As Translation.Application
+        Dim MyNewApp As Word.Application
         MyNewApp = Application.ActiveInspector.WordEditor.Application
 
         If MyNewApp.Selection.Text.Length = 0 Then
@@ -654,7 +654,7 @@ Partial Public Class ThisAddIn
         If IsEngineEnable <> enabled Then
             g_BtnTransOver.Enabled = enabled
             g_BtnTransInsert.Enabled = enabled
-            g_BtnTransViewer.Enabled = enabled
+            g_BtnSendToTA.Enabled = enabled
             g_BtnDictViewer.Enabled = enabled
             g_BtnStyleManager.Enabled = enabled
 
@@ -697,7 +697,7 @@ Partial Public Class ThisAddIn
         Dim nCount As Integer
         nCount = GetEngineStyleCount_InToolbar()
         For Index = 1 To nCount
-            CType(g_ComboStyle, Office._CommandBarComboBox).AddItem(GetEngineStyleName_InToolbar(Index - 1), Index)
+            g_ComboStyle.AddItem(GetEngineStyleName_InToolbar(Index - 1), Index)
         Next
 
         ' With no styles the combo is hidden; otherwise the first style is selected.
@@ -782,7 +782,7 @@ Partial Public Class ThisAddIn
         ' overwrite mode or follows it in insert mode.
         m_myTransRange.Select()
 
-        Dim myChar As Translation.Range
+        Dim myChar As Word.Range
         Dim strDefaultFontName As String
 
         AddinLib.GetSharedFontName(m_strSrcFont, m_strDstFont)
@@ -807,7 +807,7 @@ Partial Public Class ThisAddIn
         ' to the typed text; the previous font name is restored afterwards.
         If m_bInsert = True Then
             ' Insert mode.
-            m_wdSelection.Collapse(Translation.WdCollapseDirection.wdCollapseEnd)
+            m_wdSelection.Collapse(Word.WdCollapseDirection.wdCollapseEnd)
             m_wdSelection.Font.Name = m_strDstFont
             m_wdSelection.TypeText(vbVerticalTab & strDstLine)
             m_wdSelection.Font.Name = strDefaultFontName
@@ -826,7 +826,7 @@ ErrorManage:
         ' font changes.
         If m_bInsert = True Then
             ' Insert mode.
-            m_wdSelection.Collapse(Translation.WdCollapseDirection.wdCollapseEnd)
+            m_wdSelection.Collapse(Word.WdCollapseDirection.wdCollapseEnd)
             m_wdSelection.TypeText(vbVerticalTab & strDstLine)
         Else
             m_wdSelection.TypeText(strDstLine)
@@ -836,7 +836,7 @@ ErrorManage:
 
     End Function
 
-    Private Function EntryTransBlock(ByVal myChar As Translation.Range) As Long
+    Private Function EntryTransBlock(ByVal myChar As Word.Range) As Long
 
         ' Lets pending window messages run between characters, so the cancel dialog stays
         ' responsive during long selections. fAppBase must be set first, which
@@ -900,14 +900,14 @@ ErrorManage:
 
     End Function
 
-    Private Function TranslateSentences(ByVal SelectRange As Translation.Range) As Long
+    Private Function TranslateSentences(ByVal SelectRange As Word.Range) As Long
 
         On Error GoTo ErrorManage
 
-        Dim myChar As Translation.Range
+        Dim myChar As Word.Range
         Dim lRet As Long = 1
 
-        Dim myParagraph As Translation.Range
+        Dim myParagraph As Word.Range
         myParagraph = SelectRange
 
         InitTransBlock()
@@ -925,7 +925,7 @@ ErrorManage:
                 ' The start moves past the character before that character is entered. myChar
                 ' keeps its own one-character range while myParagraph shrinks by one on each pass,
                 ' and the loop ends when the range is empty.
-                myParagraph.MoveStart(Translation.WdUnits.wdCharacter, 1)
+                myParagraph.MoveStart(Word.WdUnits.wdCharacter, 1)
             End If
             lRet = EntryTransBlock(myChar)
             ' A block result of zero or less stops the walk, and the last block is then not
@@ -951,8 +951,8 @@ ErrorManage:
         On Error Resume Next
 
         Dim TransStatus As Long
-        Dim myWordApp As Translation.Application
-        Dim mySelRange As Translation.Range
+        Dim myWordApp As Word.Application
+        Dim mySelRange As Word.Range
 
         TranslationInpector = False
         ' m_bInsert and m_wdSelection are read by NormalTranslate, so they must be set before any
@@ -975,8 +975,8 @@ ErrorManage:
 
         ' Only a normal text selection is translated. Other selection types skip translation but
         ' still return True once the dialog is hidden.
-        If myWordApp.Selection.Type = Translation.WdSelectionType.wdSelectionNormal Then
-            Dim myTextRange As Translation.Range
+        If myWordApp.Selection.Type = Word.WdSelectionType.wdSelectionNormal Then
+            Dim myTextRange As Word.Range
             myTextRange = myWordApp.Selection.Range
             TransStatus = TranslateSentences(myTextRange)
         End If
@@ -1011,17 +1011,17 @@ ErrorManage:
             nLaunch = 1
         End If
 
-        Dim MyItem As Outlook.Inspector
+        Dim myInspector As Outlook.Inspector
         Dim Mail As Object
-        Dim myWordApp As Translation.Application
+        Dim myWordApp As Word.Application
 
         ' For anything but a note, text selected in the item's Word editor takes precedence over
         ' the whole body. No selection, or a bare caret (Start = End), falls back to Body; notes
         ' always use Body.
         If itemSource.Class <> Outlook.OlObjectClass.olNote Then
             Mail = itemSource
-            MyItem = Mail.GetInspector
-            myWordApp = MyItem.WordEditor.Application
+            myInspector = Mail.GetInspector
+            myWordApp = myInspector.WordEditor.Application
             If myWordApp.Selection Is Nothing Then
                 strTempBody = itemSource.Body
             Else
@@ -1072,7 +1072,7 @@ ErrorManage:
             ' The source item is never changed. The translation is written into a copy, which is
             ' saved and then shown.
             newItem = itemSource.Copy
-            Dim nFSSU As Integer
+            Dim nToPos As Integer
             ' Notes take no subject prefix; only their body is set.
             If itemSource.Class = Outlook.OlObjectClass.olNote Then
                 If bBoth = True Then
@@ -1088,11 +1088,11 @@ ErrorManage:
                     ' name. For "Src to Dst", InStr returns 4 and Mid at 8 gives "D", so the
                     ' subject becomes "[D]" plus the trimmed original. If " to " is absent, InStr
                     ' returns 0 and the fourth character of the name is used.
-                    nFSSU = InStr(1, AddinLib_InToolbar.CurrentEnginePair, " to ", CompareMethod.Text)
-                    newItem.Subject = "[" & Mid(AddinLib_InToolbar.CurrentEnginePair, nFSSU + 4, 1) & "]" & Trim(itemSource.Subject)
+                    nToPos = InStr(1, AddinLib_InToolbar.CurrentEnginePair, " to ", CompareMethod.Text)
+                    newItem.Subject = "[" & Mid(AddinLib_InToolbar.CurrentEnginePair, nToPos + 4, 1) & "]" & Trim(itemSource.Subject)
                 Else
-                    nFSSU = InStr(1, AddinLib.CurrentEnginePair, " to ", CompareMethod.Text)
-                    newItem.Subject = "[" & Mid(AddinLib.CurrentEnginePair, nFSSU + 4, 1) & "]" & Trim(itemSource.Subject)
+                    nToPos = InStr(1, AddinLib.CurrentEnginePair, " to ", CompareMethod.Text)
+                    newItem.Subject = "[" & Mid(AddinLib.CurrentEnginePair, nToPos + 4, 1) & "]" & Trim(itemSource.Subject)
                 End If
                 If bBoth = True Then
                     newItem.Body = Trim(itemSource.Body) & vbCrLf & vbCrLf & strRtn
@@ -1214,9 +1214,7 @@ ErrorResume:
     End Sub
 
     Public Function ExsitWatchForm(ByVal command As Integer) As Boolean
-        Dim rtn As Boolean = False
-        rtn = AddinLib.ExsitWatchForm(command)
-        Return rtn
+        Return AddinLib.ExsitWatchForm(command)
     End Function
 
     Public Sub MyClock(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -1250,10 +1248,10 @@ ErrorResume:
         Return AddinLib.LaunchTranslationViewer(strSelText)
     End Function
 
-    Public Function LaunchTranslationViewer2(ByVal int As Integer) As Boolean
+    Public Function LaunchTranslationViewer2(ByVal nLaunch As Integer) As Boolean
         Dim strSelText As String
         strSelText = GetSelectedText()
-        Return AddinLib.LaunchTranslationViewer2(strSelText, int)
+        Return AddinLib.LaunchTranslationViewer2(strSelText, nLaunch)
     End Function
 
     ' Call AddinLib.LaunchDictionaryViewer.
@@ -1366,8 +1364,8 @@ ErrorResume:
 
     End Sub
 
-    ' Click TransViewer Button.
-    Private Sub g_BtnTransViewer_Click(ByVal Ctrl As Office.CommandBarButton, ByRef CancelDefault As Boolean) Handles g_BtnTransViewer.Click
+    ' Click SendToTA Button.
+    Private Sub g_BtnSendToTA_Click(ByVal Ctrl As Office.CommandBarButton, ByRef CancelDefault As Boolean) Handles g_BtnSendToTA.Click
 
         Dim strSelText As String
         strSelText = GetSelectedText_InToolbar(ERROR_NO_SELITEM, ERROR_NOT_ITEMS, ERROR_NOT_TRANS_ITEM)
