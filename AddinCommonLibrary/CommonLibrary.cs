@@ -593,7 +593,7 @@ namespace AddinCommonLibrary
 		}
 
 		// タッチフォームがあるか
-		public bool ExsitWatchForm(int command)
+		public bool ExistWatchForm(int command)
 		{
 			bool success = false;
 			// クリックで処理

@@ -518,7 +518,7 @@ Partial Public Class OutlookRibbon
         Try
             ' Each click toggles the mode. If the translation watch form (0) already exists, touch
             ' mode is turned off. Otherwise touch translation is turned on.
-            If fThisAddin.ExsitWatchForm(WATCHCOMMAND.TRANSLATE) Then
+            If fThisAddin.ExistWatchForm(WATCHCOMMAND.TRANSLATE) Then
                 m_watch = False
                 fThisAddin.TSelectedindex = 0
             Else
@@ -536,7 +536,7 @@ Partial Public Class OutlookRibbon
     Public Sub OnTouchDict(ByVal control As Office.IRibbonControl)
         Try
             ' The lookup form is index 1. Turning lookup on sets TSelectedindex to 2.
-            If fThisAddin.ExsitWatchForm(WATCHCOMMAND.LOOKUP) Then
+            If fThisAddin.ExistWatchForm(WATCHCOMMAND.LOOKUP) Then
                 m_watch = False
                 fThisAddin.TSelectedindex = 0
             Else

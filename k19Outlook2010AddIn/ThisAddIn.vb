@@ -1213,8 +1213,8 @@ ErrorResume:
         AddinLib.HideTouchTranslationForm()
     End Sub
 
-    Public Function ExsitWatchForm(ByVal command As Integer) As Boolean
-        Return AddinLib.ExsitWatchForm(command)
+    Public Function ExistWatchForm(ByVal command As Integer) As Boolean
+        Return AddinLib.ExistWatchForm(command)
     End Function
 
     Public Sub MyClock(ByVal sender As Object, ByVal e As System.EventArgs)

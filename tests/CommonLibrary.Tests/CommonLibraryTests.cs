@@ -193,16 +193,16 @@ namespace CommonLibrary.Tests
 		{
 			Initialized();
 			fLib.ShowWatchForm(1, "OUTLOOK");
-			Assert.True(fLib.ExsitWatchForm(0));
-			Assert.False(fLib.ExsitWatchForm(0));
-			Assert.False(fLib.ExsitWatchForm(1));
+			Assert.True(fLib.ExistWatchForm(0));
+			Assert.False(fLib.ExistWatchForm(0));
+			Assert.False(fLib.ExistWatchForm(1));
 			fLib.ShowWatchForm(0, "OUTLOOK");
 			Form lookup = Application.OpenForms.Cast<Form>().Single(f => f.Text == "タッチ辞書引き");
 			Assert.True(lookup.Visible);
 			fLib.ShowWatchForm(1, "OUTLOOK");
 			fLib.HideWatchForm();
 			Assert.False(lookup.Visible);
-			Assert.False(fLib.ExsitWatchForm(0));
+			Assert.False(fLib.ExistWatchForm(0));
 		}
 
 		// The sentence under the pointer goes to the viewer once; the word to the dictionary.
