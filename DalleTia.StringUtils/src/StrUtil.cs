@@ -78,7 +78,7 @@ namespace DalleTia.StringUtils
 		}
 		#endregion
 
-		#region Mehtod for 全角・半角関係。 
+		#region Method for 全角・半角関係。 
 		#region 変換つかわない場合。
 		public static string HanToZen(string hanString)
 		{
